@@ -1,0 +1,6 @@
+''' <summary>
+''' Declares no members and, unlike the screens, does not inherit BaseScreen.
+''' </summary>
+Public Class Docked
+
+End Class

@@ -1,0 +1,8 @@
+''' <summary>
+''' Plain holder for a name and two values; all start empty or zero.
+''' </summary>
+Public Class Inxedi
+    Public Name As String = ""
+    Public Value As Single = 0
+    Public SValue As Single = 0
+End Class

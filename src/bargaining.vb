@@ -1,0 +1,6 @@
+''' <summary>
+''' Has no members yet, so it holds no state or behaviour.
+''' </summary>
+Public Class bargaining
+
+End Class
