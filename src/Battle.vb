@@ -210,7 +210,7 @@ Public Class Battle
                     OreToOres.Convert(5, "BaTtLe", i, True)
                 Next
 
-                Missile += GetRandom(20, 40)
+                PlayerShit.Missile += GetRandom(20, 40)
             End If
 
 

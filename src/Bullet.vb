@@ -19,5 +19,30 @@ Public Class Bullet
         End If
 
     End Sub
+    ''' <summary>
+    ''' A player's bullet (Owner 1) hits the enemy at index, or the mothership for -1; an enemy's
+    ''' (Owner 0) hits the player. Boxes are centred on target.
+    ''' </summary>
+    Sub checkfor(ByVal target As Vector2, ByVal index As Integer)
+        Dim size As Vector2
+        If Owner = 0 Then
+            size = New Vector2(36, 40)
+        ElseIf index >= 0 Then
+            size = New Vector2(50, 38)
+        Else
+            size = New Vector2(132, 104)
+        End If
+        If Inuse And Math.Abs(loc.X - target.X) <= size.X / 2 And Math.Abs(loc.Y - target.Y) <= size.Y / 2 Then
+            Inuse = False
+            If Owner = 0 Then
+                PlayerShit.HP -= 5
+            ElseIf index >= 0 Then
+                Battle.enemies(index).HP -= PlayerShit.Damage
+                Battle.enemies(index).hit = 10
+            Else
+                Battle.MS_HP -= PlayerShit.Damage
+            End If
+        End If
+    End Sub
 
 End Class

@@ -15,6 +15,13 @@ Public Class Credits
     Dim scroll As Integer
     Dim AniTime As Double
     Dim sters(49) As Rectangle
+    Public Sub New()
+        Name = "Credits"
+        Entries = New List(Of MenuEntry)
+        For Each line In {GameVersion.GameName, "", "A 2D space game", "", "Programming, art and design", "The IxdaRio developers", "", "Built with MonoGame", "Fonts: DejaVu", "", "Thanks for playing!"}
+            AddEntry(line, True)
+        Next
+    End Sub
     Public Overloads Sub AddEntry(text As String, ByVal enabled As Boolean)
         Dim entry As New MenuEntry
         With entry

@@ -277,5 +277,90 @@ Public Class DataBase
         Next
     End Sub
 
+    ''' <summary>
+    ''' Fills CB_SunSS with the home system: 0 the Sun, 1-9 the planets, 10 Earth's Moon, 11-90 the
+    ''' asteroid belt and 91 Ceres. Distances and sizes are in world units (a scale-1 pixel); Speed is
+    ''' the orbit angle gained per 10 ms tick.
+    ''' </summary>
+    Public Shared Sub LOAD_SunSS()
+        ReDim CB_SunSS(91)
+        Dim names() As String = {"Sun", "Mercury", "Venus", "Earth", "Mars", "Jupiter", "Saturn", "Uranus", "Neptune", "Pluto", "Moon"}
+        Dim dists() As Integer = {0, 80, 120, 170, 230, 420, 600, 850, 1100, 1350, 14}
+        Dim sizes() As Point = {New Point(50, 50), New Point(4, 4), New Point(7, 7), New Point(8, 8), New Point(5, 5), New Point(22, 22), New Point(36, 18), New Point(12, 14), New Point(12, 12), New Point(3, 3), New Point(3, 3)}
+        Dim colours() As Color = {Color.Yellow, Color.Gray, Color.Khaki, Color.RoyalBlue, Color.OrangeRed, Color.SandyBrown, Color.Wheat, Color.PaleTurquoise, Color.Blue, Color.Tan, Color.LightGray}
+        Dim landable() As Boolean = {False, True, True, True, True, False, False, False, False, True, True}
+        Dim gravity() As Single = {0, 0.04, 0.09, 0.1, 0.04, 0, 0, 0, 0, 0.01, 0.02}
+        Dim air() As Single = {0, 0, 0.03, 0.01, 0.003, 0, 0, 0, 0, 0, 0}
+        Dim weather() As Integer = {0, 0, 1, 2, 1, 0, 0, 0, 0, 4, 0}
+        Dim info() As String = {"The Sun: the star of the home system.", "Mercury: small, airless and scorched.", "Venus: crushing clouds of acid.", "Earth: home, with its oceans and its Moon.", "Mars: the red desert planet.", "Jupiter: the largest gas giant.", "Saturn: the ringed gas giant.", "Uranus: an ice giant on its side.", "Neptune: the windy blue ice giant.", "Pluto: a frozen dwarf far out.", "Moon: Earth's grey satellite."}
+        For i = 0 To 10
+            CB_SunSS(i) = HomeBody(names(i), If(i = 0, 0, If(i = 10, 2, 1)), If(i = 10, 3, 0), dists(i), sizes(i), colours(i), info(i), i)
+            With CB_SunSS(i)
+                .landable = landable(i)
+                .Gravity = gravity(i)
+                .AirFriction = air(i)
+                .atmosphere = air(i) > 0
+                .weather = weather(i)
+                .RotDr = If(i = 6, New Vector2(29.5F, 15.5F), If(i = 7, New Vector2(15.5F, 17.5F), New Vector2(15.5F, 15.5F)))
+            End With
+        Next
+        With CB_SunSS(3)
+            .hasocean = True
+            .oceanH = 400
+            .Colous(0) = Color.SkyBlue
+            .Colous(1) = Color.DodgerBlue
+            .Colous(2) = Color.RoyalBlue
+            .hassatt = True
+            .satts = 1
+            ReDim .Sattelites(1)
+            .Sattelites(0) = CB_SunSS(10)
+            .Sattelites(1) = New SolarBody With {.Name = "NAN"}
+        End With
+        CB_SunSS(10).issatt = True
+        For i = 11 To 90
+            CB_SunSS(i) = HomeBody("Asteroid " & (i - 10), 3, 0, 300 + (i * 37) Mod 60, New Point(1 + i Mod 3, 1 + i Mod 3), Color.Silver, "An asteroid of the main belt.", i)
+            CB_SunSS(i).landable = True
+            CB_SunSS(i).Gravity = 0.005
+        Next
+        CB_SunSS(91) = HomeBody("Ceres", 3, 0, 330, New Point(4, 4), Color.DarkKhaki, "Ceres: the dwarf planet of the asteroid belt.", 91)
+        CB_SunSS(91).landable = True
+        CB_SunSS(91).Gravity = 0.01
+    End Sub
+
+    ''' <summary>
+    ''' One home-system body on its orbit round parint, with its landing fields filled from n (the
+    ''' same n always gives the same body).
+    ''' </summary>
+    Private Shared Function HomeBody(ByVal name As String, ByVal type As Integer, ByVal parint As Integer, ByVal dist As Integer, ByVal size As Point, ByVal colour As Color, ByVal info As String, ByVal n As Integer) As SolarBody
+        Dim rnd As New Random(n)
+        Dim b As New SolarBody
+        With b
+            .Name = name
+            .Type = type
+            .parint = parint
+            .Dist = dist
+            .Size = size
+            .Colour = colour
+            .Info = info
+            .orbit = rnd.NextDouble() * Math.PI * 2
+            .Speed = If(type = 2, 0.005, If(dist > 0, 0.0005 * (170 / dist) ^ 1.5, 0))
+            .StartPOS = New Point(CInt(dist * Math.Cos(.orbit)), CInt(dist * Math.Sin(.orbit)))
+            .RotationSpeed = CSng(rnd.NextDouble() * 0.02 - 0.01)
+            .gastype = -1
+            .timescale = 1
+            .LandValue = rnd.Next(1, 4)
+            ReDim .Colous(10)
+            .Colous(0) = Color.Black
+            For c = 1 To 10
+                .Colous(c) = New Color(colour.ToVector3() * CSng(1.1 - c * 0.07))
+            Next
+            ReDim .Ores(24)
+            For o = 0 To 24
+                .Ores(o) = If(rnd.Next(0, 100) < 60 - o * 2, rnd.Next(1, 4), 0)
+            Next
+            .Ores(0) = rnd.Next(1, 4)
+        End With
+        Return b
+    End Function
 
 End Class

@@ -10,6 +10,9 @@ Public Class HELP
     Inherits BaseScreen
     Dim AniTime As Double
     Dim offset As Point
+    Public Sub New()
+        Name = "HELP"
+    End Sub
     ''' <summary>
     ''' Escape clears the HALP flag and resumes the other screens before this one unloads itself by
     ''' name.

@@ -37,7 +37,7 @@ Public Class Landing
 
         ' Fuel is checked before consumption is subtracted, so the last burn can leave it below
         ' zero.
-        If (Input.KeyDown(Keys.W) Or Input.KeyDown(Keys.Up)) And released = False And deathtype = 0 And PlayerShit.fuel > 0 Then
+        If (Input.KeyDown(Keys.W) Or Input.KeyDown(Keys.Up)) And released = False And GenerateTerrain.deathtype = 0 And PlayerShit.fuel > 0 Then
             landed = False
             Vel.Y -= Thrust
 
@@ -80,7 +80,7 @@ Public Class Landing
 
         ' Deploying the rover sets released, so the parachute block below cannot fire on the same
         ' Enter press.
-        If landed = True And Input.KeyPressed(Keys.Enter) And deathtype = 0 And released = False Then
+        If landed = True And Input.KeyPressed(Keys.Enter) And GenerateTerrain.deathtype = 0 And released = False Then
             released = True
             energy = emax
             ScreenManager.AddScreen(New Rover)

@@ -13,6 +13,14 @@ Public Class MainMenu
     ''' Shared by all instances, so a new menu does not restart at -200 by itself.
     ''' </summary>
     Public Shared slide As Integer = -200
+    Public Sub New()
+        Name = "MainMenu"
+        Entries = New List(Of MenuEntry)
+        AddEntry("New Game", True)
+        AddEntry("Options", True)
+        AddEntry("Credits", True)
+        AddEntry("Exit", True)
+    End Sub
     Public Overloads Sub AddEntry(ByVal text As String, ByVal enabled As Boolean)
         Dim entry As New MenuEntry
 

@@ -11,6 +11,11 @@ Public Class Naming
 
     Dim nayme As String
     Dim sters() As Rectangle
+    Public Sub New()
+        Name = "Naming"
+        nayme = ""
+        sters = NewSters(200)
+    End Sub
 
     ''' <summary>
     ''' Each ElseIf chain stops at the first matching key, so at most one character is added per
@@ -188,7 +193,6 @@ Public Class Naming
         ' Starting a new game uses the typed seed. Enter is accepted even when the seed is empty.
         If Input.KeyPressed(Keys.Enter) Then
             DataBase.LOAD_SunSS()
-            Stars.LoadDefaults()
             DataBase.ORESLOAD()
             DataBase.UPGRADELOAD()
             ScreenManager.AddScreen(New SunSS())
@@ -204,6 +208,7 @@ Public Class Naming
                 ' seed. An empty seed adds nothing.
                 PCInfo.Seed = CInt(PCInfo.Seed + (AscW(nayme.ToCharArray(b, 1)) ^ 3))
             Next
+            Stars.LoadDefaults()
             ScreenManager.UnloadScreen("Naming")
         End If
 
@@ -214,15 +219,15 @@ Public Class Naming
 
         ' This is the same file test Draw uses for the Space hint, so the hint appears only when
         ' Space will load.
-        If Input.KeyPressed(Keys.Space) And IO.File.Exists(Save.loc + "Sav.ecroso") Then
+        If Input.KeyPressed(Keys.Space) And IO.File.Exists(Save.loc + "Sav.evraro") Then
             DataBase.LOAD_SunSS()
-            Stars.LoadDefaults()
             DataBase.ORESLOAD()
             DataBase.UPGRADELOAD()
             PlayerShit.Reset()
             ' Save.Load runs after the defaults and resets above, so nothing later in this block
             ' resets what it loaded.
             Save.Load()
+            Stars.LoadDefaults()
             ScreenManager.AddScreen(New TC_Main())
             ' These assignments run after Save.Load, so every load starts at the Sun and Earth
             ' whatever the save held.
@@ -250,7 +255,7 @@ Public Class Naming
         ' Half the measured size is subtracted to centre the text on (640, 360). The string is
         ' measured on every frame because the seed can change between frames.
         Globals.SpriteBatch.DrawString(Fonts.OCRAEXT, "Your Universe's Seed: " + nayme, New Vector2(640 - (Fonts.OCRAEXT.MeasureString("Your Universe's Seed: " + nayme).X / 2), 360 - (Fonts.OCRAEXT.MeasureString("Your Universe's Seed: " + nayme).Y / 2)), Color.Yellow)
-        If IO.File.Exists(Save.loc + "Sav.ecroso") Then
+        If IO.File.Exists(Save.loc + "Sav.evraro") Then
             ' This hint is centred horizontally on x = 640 with its vertical centre at y = 700,
             ' close to the bottom of the layout.
             Globals.SpriteBatch.DrawString(Fonts.OCRAEXT, "Press Space Bar to load your last save", New Vector2(640 - (Fonts.OCRAEXT.MeasureString("Press Space Bar to load your last save").X / 2), 700 - (Fonts.OCRAEXT.MeasureString("Press Space Bar to load your last save").Y / 2)), Color.Yellow)

@@ -21,6 +21,14 @@ Public Class Options
         Entries.Add(NewEd)
     End Sub
     Dim sters() As Rectangle
+    Public Sub New()
+        Name = "Options"
+        Entries = New List(Of MenuEntry)
+        AddEntry("Back", True)
+        AddEntry(If(PlayerShit.Hints, "Hints: On", "Hints: Off"), True)
+        AddEntry("Delete Save", True)
+        sters = NewSters(200)
+    End Sub
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Keys.Up) Or Input.KeyPressed(Keys.W) Then
             MenuSelect -= 1

@@ -10,6 +10,23 @@ Public Class PCInfo
     Public Shared StarNoNe As Integer
     Public Shared Seed As Integer
     Public Shared Mater As Integer()
+    ''' <summary>
+    ''' Back to the start of a new game: at the Sun, nothing selected, seed 0.
+    ''' </summary>
+    Public Shared Sub Reset()
+        Cores = 0
+        XThreds = 0
+        StarNo = 0
+        StarNoNe = 0
+        StarName = "Sun"
+        BodyName = "None"
+        POS_GM = Point.Zero
+        POS_SS = Point.Zero
+        POS_CB = Point.Zero
+        Body = 0
+        Seed = 0
+        Mater = Nothing
+    End Sub
 End Class
 ''' <summary>
 ''' Shared player state. Every field initializer here has to match the value Reset assigns.
@@ -105,16 +122,46 @@ Public Class Stars
     ''' </summary>
     Public Shared Locations(10000) As Star
     Public Shared mas As Integer = 37
+    ''' <summary>
+    ''' The handmade stars, in their fixed slots after the Sun, and the galaxy coordinates they sit at.
+    ''' </summary>
+    Public Shared Handmade() As String = {"Sun", "Alpha Centauri A", "Proxima Centauri", "Kerbol", "Thanatos", "Kalamari", "Proletaria", "Blob", "Bramenia", "Autnagrag"}
+    Private Shared HandmadeAt() As Point = {New Point(630, 350), New Point(720, 300), New Point(700, 420), New Point(-900, 1500), New Point(3100, -2400), New Point(-4200, -3000), New Point(5200, 4100), New Point(-6500, 5200), New Point(2300, 7000), New Point(-8200, -7300)}
+
+    ''' <summary>
+    ''' Fills Locations with the galaxy of PCInfo.Seed: the handmade stars first, then stars named by
+    ''' Name.Create, scattered where the map's crosshair reaches them (loc pans +-11000).
+    ''' </summary>
+    Public Shared Sub LoadDefaults()
+        Dim rnd As New Random(PCInfo.Seed)
+        For i = 0 To Locations.Length - 1
+            Dim st As New Star
+            st.Size = rnd.Next(8, 24)
+            st.colour = New Color(rnd.Next(180, 256), rnd.Next(150, 256), rnd.Next(120, 256))
+            If i < Handmade.Length Then
+                st.Name = Handmade(i)
+                st.loca = HandmadeAt(i)
+                st.Handmade = True
+            Else
+                st.Name = Name.Create(i, rnd.Next(1, 3)).Trim()
+                st.loca = New Point(rnd.Next(-10300, 11600), rnd.Next(-10600, 11300))
+                st.Aliens = rnd.Next(0, 100) < 8
+            End If
+            Locations(i) = st
+        Next
+        Locations(0).Size = 20
+        Locations(0).colour = Color.Yellow
+    End Sub
 End Class
-Public Class Globals
-    Public Shared Content As Content.ContentManager
-    Public Shared Graphics As GraphicsDeviceManager
-    Public Shared SpriteBatch As SpriteBatch
-    Public Shared GameTime As GameTime
-    Public Shared WindowFocused As Boolean
-    Public Shared GameSize As Vector2
-    Public Shared BackBuffer As RenderTarget2D
-End Class
+Public Module Globals
+    Public Content As Content.ContentManager
+    Public Graphics As GraphicsDeviceManager
+    Public SpriteBatch As SpriteBatch
+    Public GameTime As GameTime
+    Public WindowFocused As Boolean
+    Public GameSize As Vector2
+    Public BackBuffer As RenderTarget2D
+End Module
 ''' <summary>
 ''' Keyboard snapshots. KeyPressed is true only on the first update in which a key goes down.
 ''' </summary>
@@ -179,6 +226,11 @@ Public Class Game1
     Protected Overrides Sub LoadContent()
         Globals.SpriteBatch = New SpriteBatch(GraphicsDevice)
         Globals.Content = Content
+        GameSize = New Vector2(1280, 720)
+        BackBuffer = New RenderTarget2D(GraphicsDevice, 1280, 720)
+        Globals.Graphics.PreferredBackBufferWidth = 1280
+        Globals.Graphics.PreferredBackBufferHeight = 720
+        Globals.Graphics.ApplyChanges()
         Fonts.Load()
         Textures.Load()
         Me.ScreenManager = New ScreenManager

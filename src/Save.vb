@@ -134,7 +134,7 @@ Public Class Save
             PCInfo.BodyName = st(58)
             For y = 0 To DataBase.Upgrades.Length - 1
                 If Not y = 19 Then
-                    DataBase.Upgrades(y).Uses = CType(st(59).Substring(y, 1), Integer)
+                    DataBase.Upgrades(y).Uses = CType(st(59).Substring(If(y > 19, y - 1, y), 1), Integer)
                 End If
 
             Next

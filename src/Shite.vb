@@ -14,6 +14,13 @@ Public Class Shite
     Dim MenuSize As Vector2
     Dim MenuPos As Vector2
 
+    Public Sub New()
+        Name = "GameSelector"
+        Entries = New List(Of MenuEntry)
+        AddEntry("Mode 0: Regenerating", True)
+        AddEntry("Mode 1: Single Run", True)
+        AddEntry("Mode 2: Threaded", True)
+    End Sub
     'OPTIONS-----------------
     'PAUSE-------------------
 

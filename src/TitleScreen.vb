@@ -11,6 +11,10 @@ Public Class TitleScreen
     ''' </summary>
     Public Shared fade As Integer = 0
     Dim sters() As Rectangle
+    Public Sub New()
+        Name = "TitleScreen"
+        sters = NewSters(200)
+    End Sub
     Public Overrides Sub HandleInput()
         MyBase.HandleInput()
         ' Enter only acts while MainMenu.slide is negative. It sets slide to -10 and fade to full
