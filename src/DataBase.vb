@@ -325,6 +325,7 @@ Public Class DataBase
         CB_SunSS(91) = HomeBody("Ceres", 3, 0, 330, New Point(4, 4), Color.DarkKhaki, "Ceres: the dwarf planet of the asteroid belt.", 91)
         CB_SunSS(91).landable = True
         CB_SunSS(91).Gravity = 0.01
+        SolarBody.Advance(CB_SunSS, 91)
     End Sub
 
     ''' <summary>
