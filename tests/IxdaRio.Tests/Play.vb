@@ -18,6 +18,8 @@ Public Module Play
             Game = New Game1()
             Game.RunOneFrame()
         End If
+        ' A fresh batch, in case a failed test left the last one open.
+        Globals.SpriteBatch = New Graphics.SpriteBatch(Globals.Graphics.GraphicsDevice)
         ScreenManager.Screens.Clear()
         ScreenManager.Paused.Clear()
         PlayerShit.HALP = False
