@@ -11,6 +11,16 @@ Public Class CelestialBodyMenu : Inherits BaseScreen
     ''' </summary>
     Public Shared type As Integer = 0
 
+    Public Sub New()
+        Name = "CBMenu"
+        Entries = New List(Of MenuEntry)
+        AddEntry("Travel", True)
+        AddEntry("Info", True)
+        AddEntry("Close", True)
+        ' Puts the entries at y 300, 330 and 360, inside the dark panel Draw paints at y 300.
+        MenuPos.Y = 70
+    End Sub
+
     Public Sub AddEntry(ByVal text As String, ByVal enabled As Boolean)
         Dim NewEntry As New MenuEntry()
 

@@ -17,6 +17,16 @@ Public Class Galaxy_Map
     Dim TradeCentre As Point
     Dim tcsiz3e As Integer
 
+    Public Sub New()
+        Name = "Galaxy Map"
+        zoom = 1
+        EC = 5
+        ' The trade centre sits just left of the Sun, drawn from its 23x23 sprite cell.
+        TradeCentre = New Point(540, 400)
+        tcsiz3e = 23
+        loc = PCInfo.POS_GM
+    End Sub
+
 
     Public Overrides Sub HandleInput()
 

@@ -21,6 +21,11 @@ Public Class HyperDrive
     Private sters As Rectangle()
     Dim brightness As Point
 
+    Public Sub New()
+        Name = "HyperDrive"
+        sters = NewSters(200)
+    End Sub
+
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Microsoft.Xna.Framework.Input.Keys.Enter) Then
             Select Case PCInfo.StarName
