@@ -8,6 +8,9 @@ Imports System.Reflection
 ''' </summary>
 Public Module Play
     Private ReadOnly CurrentKeys As FieldInfo = GetType(Input).GetField("CurrentKeyState", BindingFlags.NonPublic Or BindingFlags.Static)
+    Private ReadOnly GameTimer As FieldInfo = GetType(Game).GetField("_gameTimer", BindingFlags.NonPublic Or BindingFlags.Instance)
+    Private ReadOnly PreviousTicks As FieldInfo = GetType(Game).GetField("_previousTicks", BindingFlags.NonPublic Or BindingFlags.Instance)
+    Private ReadOnly Accumulated As FieldInfo = GetType(Game).GetField("_accumulatedElapsedTime", BindingFlags.NonPublic Or BindingFlags.Instance)
     Private Game As Game1
 
     ''' <summary>
@@ -31,9 +34,12 @@ Public Module Play
 
     ''' <summary>
     ''' Runs one frame with keys held; a key held now and not in the frame before is a press.
+    ''' The game's clock is set one step behind, so the frame is exactly one fixed 1/60 s update.
     ''' </summary>
     Public Sub Frame(ParamArray keys As Keys())
         CurrentKeys.SetValue(Nothing, New KeyboardState(keys))
+        PreviousTicks.SetValue(Game, DirectCast(GameTimer.GetValue(Game), Stopwatch).Elapsed.Ticks - Game.TargetElapsedTime.Ticks)
+        Accumulated.SetValue(Game, TimeSpan.Zero)
         Game.RunOneFrame()
     End Sub
 
