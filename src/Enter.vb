@@ -21,6 +21,13 @@ Public Class Enter
     Private amination As Integer
     Private sters() As Rectangle
 
+    Public Sub New()
+        Name = "Enter"
+        State = ScreenState.Active
+        sters = NewSters(200)
+        pos = 1300
+    End Sub
+
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Microsoft.Xna.Framework.Input.Keys.Enter) Then
             ScreenManager.AddScreen(New TC_Main)

@@ -21,6 +21,13 @@ Public Class Exitin
     Private amination As Integer
     Private sters() As Rectangle
 
+    Public Sub New()
+        Name = "Exitin"
+        State = ScreenState.Active
+        sters = NewSters(200)
+        pos = 530
+    End Sub
+
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Microsoft.Xna.Framework.Input.Keys.Enter) Then
             ScreenManager.AddScreen(New Galaxy_Map)

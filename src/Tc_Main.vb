@@ -11,7 +11,13 @@ Public Class TC_Main : Inherits BaseScreen
     Public Shared ScrollColour As Color
     Dim amination As Integer = 0
     Public Shared openness As Integer
-    Public Shared player As Rectangle
+    ''' <summary>
+    ''' The standing figure before the constructor's loop: 10 passes grow it onto the floor row, Y
+    ''' 460, at Width 44 and Height 116 (the 11x29 sprite at 4x). A walk through a door ends here
+    ''' too, so the next hall grows it back.
+    ''' </summary>
+    Public Shared ReadOnly Standing As New Rectangle(600, 440, 34, 96)
+    Public Shared player As Rectangle = Standing
     Public Sub New()
         Name = "TC_Main"
         State = ScreenState.Active
@@ -20,12 +26,13 @@ Public Class TC_Main : Inherits BaseScreen
             player.Width += 1
             ' The loop ends only when Y lands exactly on 460, so Y must start even and at or
             ' below 460. Each pass adds 1 to Width and 2 to Height, because 2.2 rounds back to
-            ' an Integer. From a zero rectangle that takes 230 passes, ending at Width 230 and
-            ' Height 460.
+            ' an Integer. From Standing that takes 10 passes, ending at Width 44 and Height 116.
             player.Height += 2.2
         Loop Until player.Y = 460
 
         Save.D()
+        ScrollText = News_Generic.TradeCentre()
+        ScrollColour = Color.Yellow
     End Sub
     Public Overrides Sub HandleInput()
         ' The InvOpen flag stops more than one Inventory screen from being stacked.
@@ -33,7 +40,7 @@ Public Class TC_Main : Inherits BaseScreen
 
         If (Input.KeyDown(Keys.D) Or Input.KeyDown(Keys.Right)) And player.X < 1260 And player.Y = 460 Then
             ' The step grows with the player's width, and the result of the division is
-            ' rounded into the Integer X. For example, Width 230 gives 2 + 95 = 97 pixels per
+            ' rounded into the Integer X. For example, Width 44 gives 2 + 2 = 4 pixels per
             ' frame. Walking is only allowed on the floor row, Y = 460.
             player.X += 2 + (player.Width - 40) / 2
             ' -1 is True in VB. Draw tests this value for non-zero, and the check below resets
@@ -68,6 +75,57 @@ Public Class TC_Main : Inherits BaseScreen
 
         If Not (Input.KeyDown(Keys.A) Or Input.KeyDown(Keys.Left)) And Not (Input.KeyDown(Keys.D) Or Input.KeyDown(Keys.Right)) Then walking = 0
 
+        ' Escape leaves the station. The figure and the doors go back to their start, so the next
+        ' hall is never built with the player already on the floor row.
+        If Input.KeyPressed(Keys.Escape) Then
+            player = Standing
+            entering = 0
+            openness = 0
+            ScreenManager.AddScreen(New Exitin)
+            ScreenManager.UnloadScreen("TC_Main")
+        End If
+    End Sub
+    Public Overrides Sub Update()
+        AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
+        If AniTime > 2 Then
+            AniTime = 0
+            ' Once the whole headline has left the screen, the next one starts again at 1290.
+            Scroll -= 2
+            If Scroll + Fonts.Quartz.MeasureString(ScrollText).X < 0 Then
+                Scroll = 1290
+                ScrollText = News_Generic.TradeCentre()
+            End If
+            If walking Then amination += 1
+            Select Case entering
+                Case 1, 2, 4, 5
+                    ' The door opens to its 150 px, then the player walks in, undoing the
+                    ' constructor's steps back to Standing, then the room opens.
+                    If openness < 150 Then
+                        openness += 5
+                    ElseIf player.Y > Standing.Y Then
+                        player.Y -= 2
+                        player.Width -= 1
+                        player.Height -= 2
+                    Else
+                        Select Case entering
+                            Case 1 : ScreenManager.AddScreen(New TC_Upgrade)
+                            Case 2 : ScreenManager.AddScreen(New TC_Store)
+                            Case 4 : ScreenManager.AddScreen(New TC_Repair)
+                            Case 5
+                                TradeCentre.alien = Randomz.GetRandom(0, 4)
+                                ScreenManager.AddScreen(New TradeCentre)
+                        End Select
+                        ScreenManager.UnloadScreen("TC_Main")
+                    End If
+                Case Is < 0
+                    ' Back from a room: the door closes, then W works again.
+                    openness -= 5
+                    If openness <= 0 Then
+                        openness = 0
+                        entering = 0
+                    End If
+            End Select
+        End If
     End Sub
     Public Overrides Sub Draw()
         Globals.SpriteBatch.Begin(SpriteSortMode.FrontToBack, BlendState.AlphaBlend,
