@@ -11,6 +11,17 @@ Public Class TC_Repair
     Private MenuPos As Vector2
     Private rotation As Single
 
+    Sub New()
+        Name = "TC_Repair"
+        State = ScreenState.Active
+        Entries = New List(Of MenuEntry)
+        ' Each refill is offered only while something is missing; Exit always is.
+        AddEntry("Repair Hull", PlayerShit.HP < PlayerShit.HPmax)
+        AddEntry("Refuel Ship", PlayerShit.ShipFuel < PlayerShit.ShipFuelmax)
+        AddEntry("Restock Probes", PlayerShit.probes < 6)
+        AddEntry("Exit", True)
+        MenuSelect = Entries.FindIndex(Function(e) e.Enabled)
+    End Sub
     Sub AddEntry(ByVal text As String, ByVal enabled As Boolean)
         Dim entry As New MenuEntry()
         With entry

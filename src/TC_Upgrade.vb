@@ -89,11 +89,11 @@ Public Class TC_Upgrade
                             ' Engine effects compound by multiplication, so each purchase scales
                             ' the current values rather than setting them. For example,
                             ' consumption 2.0 with a factor of 0.75 becomes 1.5, and a second
-                            ' factor of 0.75 would make it 1.125.
+                            ' factor of 0.75 would make it 1.125. The engine sets the fuel type.
                             PlayerShit.consumption *= DataBase.Upgrades(MenuSelect).Consumption
                             PlayerShit.fuelmax *= DataBase.Upgrades(MenuSelect).FuelMax
                             PlayerShit.ShipFuelmax *= DataBase.Upgrades(MenuSelect).FuelMax
-                            PlayerShit.fueltype *= DataBase.Upgrades(MenuSelect).FuelType
+                            PlayerShit.fueltype = DataBase.Upgrades(MenuSelect).FuelType
                             PlayerShit.Moneys -= DataBase.Upgrades(MenuSelect).Cost
                             DataBase.Upgrades(MenuSelect).Uses -= 1
                             PlayerShit.Ores(DataBase.Upgrades(MenuSelect).Material) -= DataBase.Upgrades(MenuSelect).Material_

@@ -26,6 +26,11 @@ Public Class TradeCentre
             ' once the words countdown has reached -1.
             spek = True
         End If
+        If Input.KeyPressed(Keys.Escape) Then
+            ScreenManager.AddScreen(New TC_Main)
+            TC_Main.entering = -5
+            ScreenManager.UnloadScreen("TradeCentre")
+        End If
     End Sub
     Public Sub grab()
         ' Any alien value outside 0-3 leaves speech unchanged. Before the first match, that is the
