@@ -128,7 +128,9 @@ Public Class TC_Main : Inherits BaseScreen
         End If
     End Sub
     Public Overrides Sub Draw()
-        Globals.SpriteBatch.Begin(SpriteSortMode.FrontToBack, BlendState.AlphaBlend,
+        ' Every draw has depth 0, which FrontToBack sorts in no set order (the wall covered the
+        ' doors, the figure and the ticker's band); Immediate draws in call order.
+        Globals.SpriteBatch.Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend,
                                   SamplerState.PointClamp, DepthStencilState.Default,
                                   RasterizerState.CullNone)
         ' This shifts the scene right by 90, so door 1 spans 140–290, which matches the first
