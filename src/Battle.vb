@@ -29,6 +29,31 @@ Public Class Battle
     Dim damnit As Boolean
     Public Shared MS_HP As Integer
 
+    ''' <summary>
+    ''' A fight against a mothership (MS_HP 50) and two to four fighters above it; the player
+    ''' starts below.
+    ''' </summary>
+    Public Sub New()
+        Name = "Battle"
+        sters = NewSters(300)
+        ReDim bullets(19)
+        For i = 0 To bullets.Length - 1
+            bullets(i) = New Bullet
+        Next
+        limit = bullets.Length - 1
+        ReDim enemies(GetRandom(2, 5) - 1)
+        For i = 0 To enemies.Length - 1
+            enemies(i) = New Dortero_AI With {.location = New Vector2(GetRandom(100, 1180), GetRandom(60, 250)), .HP = GetRandom(10, 21), .rotre = GetRandom(0, 628) / 100}
+        Next
+        survivors = enemies.Length
+        MS_HP = 50
+        pos = New Vector2(640, 620)
+        speed = 0.2
+        fixed = 20
+        fuck = 50
+        damnit = True
+    End Sub
+
     Public Overrides Sub HandleInput()
         If Input.KeyDown(Keys.Up) Or Input.KeyDown(Keys.W) Then
             ' Sin drives X and Cos drives Y, so rot 0 points straight up. Turning changes rot by
@@ -203,7 +228,8 @@ Public Class Battle
 
             End If
 
-            If survivors <= 0 And MS_HP <= 0 Then
+            ' The reward is given once, when the way out opens.
+            If survivors <= 0 And MS_HP <= 0 And Not oktogo Then
 
                 oktogo = True
                 For i = 0 To 8

@@ -20,6 +20,14 @@ Public Class Dortero_AI
     Dim fixed As Integer = 20
     Dim inst As Integer = 0
     Public alive As Boolean = True
+    ''' <summary>
+    ''' Fills Bullets with idle enemy shots (Owner 0: they hit the player).
+    ''' </summary>
+    Sub New()
+        For i As Integer = 0 To Bullets.Length - 1
+            Bullets(i) = New Bullet With {.Owner = 0}
+        Next
+    End Sub
     Sub Fight()
         ' Each call counts down; at zero it picks a new duration and a new behaviour roll.
         fixed -= 1
