@@ -332,7 +332,7 @@ Public Class DataBase
     ''' One home-system body on its orbit round parint, with its landing fields filled from n (the
     ''' same n always gives the same body).
     ''' </summary>
-    Private Shared Function HomeBody(ByVal name As String, ByVal type As Integer, ByVal parint As Integer, ByVal dist As Integer, ByVal size As Point, ByVal colour As Color, ByVal info As String, ByVal n As Integer) As SolarBody
+    Friend Shared Function HomeBody(ByVal name As String, ByVal type As Integer, ByVal parint As Integer, ByVal dist As Integer, ByVal size As Point, ByVal colour As Color, ByVal info As String, ByVal n As Integer) As SolarBody
         Dim rnd As New Random(n)
         Dim b As New SolarBody
         With b
@@ -362,6 +362,102 @@ Public Class DataBase
             .Ores(0) = rnd.Next(1, 4)
         End With
         Return b
+    End Function
+
+    ''' <summary>
+    ''' The named bodies of the handmade stars, by their index in Stars.Handmade: "name,parent,dist,size"
+    ''' separated by "|", the parent an index in this list (0 the star). Size 12 or more is a gas giant.
+    ''' </summary>
+    Private Shared Worlds() As String = {"", "Polyphemus,0,320,18|Pandora,1,24,5", "Proxima Centauri b,0,90,6",
+        "Moho,0,60,3|Eve,0,110,7|Gilly,2,9,1|Kerbin,0,160,6|Mun,4,9,2|Minmas,4,14,1|Duna,0,240,4|Ike,7,7,2|Dres,0,330,3|Jool,0,520,20|Laythe,10,16,4|Vall,10,22,3|Tylo,10,29,4|Bop,10,35,1|Pol,10,40,1|Eeloo,0,800,3",
+        "Hel,0,200,6", "Octopopoulos,0,180,7", "Sovyett,0,220,8", "Blob,0,150,9", "Home,0,170,8", "Mann,0,140,6|Ekzerra,0,400,8"}
+
+    ''' <summary>
+    ''' Fills CB_StarModule with the system of Stars.Locations(star): 0 the star, whose satts counts
+    ''' the bodies 1 to satts (moons after their parent), then the asteroid belt, drawn as rocks.
+    ''' Handmade stars get their named bodies; the others are generated from the seed and the star's
+    ''' index, so a star is the same on every visit. Photigropho gets the pictures of bodies 1 to 100.
+    ''' Returns the last index filled.
+    ''' </summary>
+    Public Shared Function LOAD_StarModule(ByVal star As Integer) As Integer
+        ReDim CB_StarModule(6000)
+        Dim rnd As New Random(PCInfo.Seed + star * 6007)
+        Dim st As Star = Stars.Locations(star)
+        Dim specs As New List(Of String)
+        If st.Handmade Then
+            specs.AddRange(Worlds(star).Split("|"c))
+        Else
+            Dim d As Integer = 40
+            For p = 0 To rnd.Next(2, 9) - 1
+                d += rnd.Next(70, 170)
+                Dim sz As Integer = If(rnd.Next(0, 100) < 35, rnd.Next(12, 30), rnd.Next(3, 10))
+                Dim at As Integer = specs.Count + 1
+                specs.Add(st.Name & " " & ChrW(98 + p) & ",0," & d & "," & sz)
+                For m = 0 To rnd.Next(0, If(sz >= 12, 5, 3)) - 1
+                    specs.Add(st.Name & " " & ChrW(98 + p) & " " & {"I", "II", "III", "IV"}(m) & "," & at & "," & (sz \ 2 + 5 + m * 7) & "," & rnd.Next(1, 4))
+                Next
+            Next
+        End If
+        Dim n As Integer = specs.Count
+        CB_StarModule(0) = HomeBody(st.Name, 0, 0, 0, New Point(50, 50), st.colour, st.Name & ": the star of this system.", star)
+        CB_StarModule(0).satts = n
+        CB_StarModule(0).showme = True
+        For i = 1 To n
+            Dim f() As String = specs(i - 1).Split(","c)
+            Dim sz As Integer = f(3)
+            Dim b As SolarBody = HomeBody(f(0), If(f(1) = "0", 1, 2), f(1), f(2), New Point(sz, sz), New Color(rnd.Next(60, 256), rnd.Next(60, 256), rnd.Next(60, 256)), f(0) & ": a world of " & st.Name & ".", PCInfo.Seed + star * 6007 + i)
+            b.manual = st.Handmade
+            b.showme = True
+            b.landable = sz < 12
+            If sz >= 12 And Not st.Handmade Then
+                b.gastype = rnd.Next(0, 4)
+                For c = 0 To 2
+                    b.Colous(c) = New Color(rnd.Next(40, 256), rnd.Next(40, 256), rnd.Next(40, 256))
+                Next
+            ElseIf b.landable Then
+                b.Gravity = sz * 0.012F
+                b.atmosphere = rnd.Next(0, 2) = 1
+                If b.atmosphere Then
+                    b.AirFriction = rnd.Next(1, 30) / 1000
+                    b.weather = rnd.Next(1, 5)
+                    b.Colous(0) = New Color(rnd.Next(60, 200), rnd.Next(100, 220), rnd.Next(150, 256))
+                    b.hasocean = rnd.Next(0, 2) = 1
+                    b.oceanH = rnd.Next(380, 430)
+                    b.Colous(1) = New Color(rnd.Next(0, 60), rnd.Next(60, 160), rnd.Next(150, 256))
+                    b.Colous(2) = b.Colous(1) * 0.7F
+                End If
+            End If
+            CB_StarModule(i) = b
+        Next
+        ' Each body lists its moons, with the trailing "NAN" slot of the home table.
+        For i = 1 To n
+            Dim j As Integer = i
+            CB_StarModule(i).Sattelites = CB_StarModule.Skip(1).Take(n).Where(Function(m) m.parint = j).Concat({New SolarBody With {.Name = "NAN"}}).ToArray()
+            CB_StarModule(i).satts = CB_StarModule(i).Sattelites.Length - 1
+            CB_StarModule(i).hassatt = CB_StarModule(i).satts > 0
+            CB_StarModule(i).issatt = CB_StarModule(i).parint > 0
+        Next
+        Dim last As Integer = n
+        If Not st.Handmade Then
+            Dim belt As Integer = rnd.Next(250, 1300)
+            For k = 1 To rnd.Next(0, 40)
+                last += 1
+                CB_StarModule(last) = HomeBody("Asteroid " & k, 3, 0, belt + rnd.Next(-25, 26), New Point(1 + k Mod 3, 1 + k Mod 3), Color.Silver, "An asteroid of " & st.Name & ".", PCInfo.Seed + star * 6007 + last)
+                CB_StarModule(last).landable = True
+                CB_StarModule(last).Gravity = 0.005
+            Next
+        End If
+        ' A 31x31 round picture of each body from its ground bands (and water).
+        For i = 1 To Math.Min(n, Photigropho.Length - 1)
+            Dim px(31 * 31 - 1) As Color
+            For p = 0 To px.Length - 1
+                If (p Mod 31 - 15) ^ 2 + (p \ 31 - 15) ^ 2 <= 225 Then px(p) = CB_StarModule(i).Colous(If(CB_StarModule(i).hasocean And rnd.Next(0, 3) = 0, 1, 3 + (p \ 124 + rnd.Next(0, 2)) Mod 8))
+            Next
+            Photigropho(i) = New Texture2D(Globals.SpriteBatch.GraphicsDevice, 31, 31)
+            Photigropho(i).SetData(px)
+        Next
+        SolarBody.Advance(CB_StarModule, last)
+        Return last
     End Function
 
 End Class

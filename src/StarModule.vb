@@ -1,5 +1,6 @@
 Imports Microsoft.Xna.Framework
 Imports Microsoft.Xna.Framework.Graphics
+Imports Microsoft.Xna.Framework.Input
 
 ''' <summary>
 ''' The main flight screen. Draw renders the whole frame in a single sprite batch, layered back to
@@ -50,6 +51,329 @@ Public Class StarModule : Inherits BaseScreen
     Private rotp As Single
     Private outofb As Boolean
     Private fade As Single
+
+    ''' <summary>
+    ''' The system loaded for Seed and StarNo; Orbit_Menu and Battle come back to it as they left it.
+    ''' </summary>
+    Private Shared loaded As String
+
+    ''' <summary>
+    ''' The caller sets scale, offset, scene and freeze; arriving at another star loads its system and
+    ''' its aliens.
+    ''' </summary>
+    Public Sub New()
+        Name = "StarModule"
+        sters = NewSters(300)
+        ReDim missilea(9)
+        For i As Integer = 0 To missilea.Length - 1
+            missilea(i) = New Missile With {.dooe = True, .rocks = New Rocks(19) {}}
+            missilea(i).init()
+        Next
+        brightness = New Point(220, 0)
+        If loaded <> PCInfo.Seed & "/" & PCInfo.StarNo Then
+            loaded = PCInfo.Seed & "/" & PCInfo.StarNo
+            limiter = DataBase.CB_StarModule.Length - 1 - DataBase.LOAD_StarModule(PCInfo.StarNo)
+            Planyets = DataBase.Photigropho
+            ' Aliens wait in world coordinates inside the radar's +-26000, away from the arrival point.
+            ReDim Alerens(If(Stars.Locations(PCInfo.StarNo).Aliens, Randomz.GetRandom(2, 6), 0) - 1)
+            For i As Integer = 0 To Alerens.Length - 1
+                Dim r As Double = Randomz.GetRandom(4000, 25000), a As Double = Randomz.GetRandom(0, 628) / 100
+                Alerens(i) = New Dortero_AI With {.location = New Vector2(CSng(640 + r * Math.Cos(a)), CSng(360 + r * Math.Sin(a))), .rotre = CSng(a)}
+            Next
+        End If
+    End Sub
+
+    Public Overrides Sub HandleInput()
+        If Not freeze Then
+
+            If Input.KeyDown(Keys.W) Then
+                ' Panning adds scale to offset and 1 to offsetRAW, so offset stays offsetRAW times
+                ' scale.
+                offset.Y += scale
+                offsetRAW.Y += 1
+                paused = False
+            End If
+
+            If Input.KeyDown(Keys.A) Then
+                offset.X += scale
+                offsetRAW.X += 1
+                paused = False
+            End If
+
+            If Input.KeyDown(Keys.S) Then
+                offset.Y -= scale
+                offsetRAW.Y -= 1
+                paused = False
+            End If
+
+            If Input.KeyDown(Keys.D) Then
+                offset.X -= scale
+                offsetRAW.X -= 1
+                paused = False
+            End If
+
+            If Input.KeyPressed(Keys.Space) Then
+                If paused = True Then
+                    paused = False
+                Else
+                    paused = True
+                End If
+            End If
+
+            ' Zooming out stops at scale 1 and rebuilds offset from offsetRAW.
+            If Input.KeyPressed(Keys.O) And scale > 1 Then
+                scale -= 1
+                offset.X = offsetRAW.X * scale
+                offset.Y = offsetRAW.Y * scale
+                paused = False
+            End If
+            If Input.KeyPressed(Keys.P) Then
+                scale += 1
+                offset.X = offsetRAW.X * scale
+                offset.Y = offsetRAW.Y * scale
+                paused = False
+            End If
+
+            ' With Shift held, zoom repeats every frame instead of once per press.
+            If Input.KeyDown(Keys.LeftShift) Then
+                If Input.KeyDown(Keys.O) And scale > 1 Then
+                    scale -= 1
+                    offset.X = offsetRAW.X * scale
+                    offset.Y = offsetRAW.Y * scale
+                    paused = False
+                End If
+                If Input.KeyDown(Keys.P) Then
+                    scale += 1
+                    offset.X = offsetRAW.X * scale
+                    offset.Y = offsetRAW.Y * scale
+                    paused = False
+                End If
+            End If
+
+            ' With several arrows held the last one checked sets dir.
+            If Input.KeyDown(Keys.Up) Then
+                vvel += 1
+                dir = 0
+            End If
+
+            If Input.KeyDown(Keys.Left) Then
+                hvel -= 1
+                dir = 1
+            End If
+
+            If Input.KeyDown(Keys.Down) Then
+                vvel -= 1
+                dir = 2
+            End If
+
+            If Input.KeyDown(Keys.Right) Then
+                hvel += 1
+                dir = 3
+            End If
+
+            If Not Input.KeyDown(Keys.Up) And Not Input.KeyDown(Keys.Down) And Not Input.KeyDown(Keys.Left) And Not Input.KeyDown(Keys.Right) Then
+                blazin = False
+            Else
+                paused = False
+                blazin = True
+            End If
+
+            ' Y fires an idle missile from the ship along the heading Draw gives it.
+            If Input.KeyPressed(Keys.Y) And PlayerShit.Missile > 0 Then
+                For Each m In missilea
+                    If Not m.goin And m.dooe Then
+                        m.rot = CSng(Math.Atan2(hvel, vvel))
+                        m.loc = New Point(CInt(GameSize.X / 2), CInt(GameSize.Y / 2))
+                        m.dir = New Point(CInt(12 * Math.Sin(m.rot)), CInt(-12 * Math.Cos(m.rot)))
+                        m.goin = True
+                        PlayerShit.Missile -= 1
+                        paused = False
+                        Exit For
+                    End If
+                Next
+            End If
+
+            ' Enter works only over a selected body. PCInfo.StarName keeps the star's own name,
+            ' which GenerateTerrain compares.
+            If Input.KeyPressed(Keys.Enter) Then
+                If Not PCInfo.BodyName = "None" Then
+                    paused = True
+                    freeze = True
+                    PCInfo.POS_SS = offset
+                    Orbit_Menu.type = DataBase.CB_StarModule(PCInfo.Body).Type
+                    ScreenManager.AddScreen(New CelestialBodyMenu)
+                End If
+            End If
+
+            If Input.KeyPressed(Keys.Tab) Then
+                If letstop Then
+                    letstop = False
+                Else
+                    letstop = True
+                End If
+            End If
+
+        End If
+    End Sub
+
+    Public Overrides Sub Update()
+        Dim last As Integer = DataBase.CB_StarModule.Length - 1 - limiter
+        AniTime += GameTime.ElapsedGameTime.TotalMilliseconds
+        ' The arrival scene zooms in one step every 50 ms up to scale 30, then frees the controls.
+        If AniTime > 50 And scene Then
+            AniTime = 0
+            If scale < 30 Then
+                scale += 1
+                offset.X = offsetRAW.X * scale
+                offset.Y = offsetRAW.Y * scale
+                paused = False
+            Else
+                scene = False
+                freeze = False
+            End If
+        End If
+
+        'logic
+        If AniTime > 10 And Not paused And Not scene Then
+            AniTime = 0
+            ' brightness.X swings between 220 and 255; Y is the direction, 1 dimming.
+            If brightness.Y = 1 Then
+                brightness.X -= 1
+            Else
+                brightness.X += 1
+            End If
+            If brightness.X >= 255 Then
+                brightness.Y = 1
+            ElseIf brightness.X <= 220 Then
+                brightness.Y = 0
+            End If
+
+            aminate += 1
+            If aminate = 20 Then aminate = 0
+
+            ' Thrust moves offset only, opposite to the ship; drag takes 0.5 a tick.
+            offset.Y += vvel
+            offset.X -= hvel
+            If vvel > 0 Then
+                vvel -= 0.5
+            ElseIf vvel < 0 Then
+                vvel += 0.5
+            End If
+            If hvel > 0 Then
+                hvel -= 0.5
+            ElseIf hvel < 0 Then
+                hvel += 0.5
+            End If
+
+            SolarBody.Advance(DataBase.CB_StarModule, last)
+
+            ' A flying missile bursts into rocks round the first body it reaches, or is lost off
+            ' screen; the rocks drift and shrink, and the missile is idle again once they are gone.
+            For Each m In missilea
+                If m.goin Then
+                    m.loc.X += m.dir.X
+                    m.loc.Y += m.dir.Y
+                    For n As Integer = 1 To last
+                        Dim b As SolarBody = DataBase.CB_StarModule(n)
+                        If b.Drawable And Math.Abs(m.loc.X - b.Drawpt.X) < b.DrawSz.X / 2 And Math.Abs(m.loc.Y - b.Drawpt.Y) < b.DrawSz.Y / 2 Then
+                            m.goin = False
+                            m.dooe = False
+                            m.currel = n
+                            For Each r In m.rocks
+                                r.loc = New Point(m.loc.X - b.Drawpt.X, m.loc.Y - b.Drawpt.Y)
+                                r.vel = New Vector2(Randomz.GetRandom(-3, 4), Randomz.GetRandom(-3, 4))
+                                r.size = New Vector2(Randomz.GetRandom(4, 13), Randomz.GetRandom(4, 13))
+                                r.decay = Randomz.GetRandom(1, 4) / 10
+                            Next
+                            Exit For
+                        End If
+                    Next
+                    If m.loc.X < 0 Or m.loc.X > GameSize.X Or m.loc.Y < 0 Or m.loc.Y > GameSize.Y Then m.goin = False
+                ElseIf Not m.dooe Then
+                    For Each r In m.rocks
+                        r.AI()
+                    Next
+                    m.dooe = m.rocks.All(Function(r) r.size.X <= 0 And r.size.Y <= 0)
+                End If
+            Next
+
+            ' Flying into an alien starts a battle; that alien is gone when the ship comes back.
+            For Each al In Alerens
+                If al.Hitbox() Then
+                    Alerens = Alerens.Where(Function(x) x IsNot al).ToArray()
+                    ScreenManager.AddScreen(New Battle)
+                    ScreenManager.UnloadScreen("StarModule")
+                    Exit For
+                End If
+            Next
+        End If
+
+        ' Placed every frame, so panning and zooming show while paused.
+        If scale > 0 Then SolarBody.Locate(DataBase.CB_StarModule, last, offset, scale)
+
+        ' The selection is cleared every frame and set again while the screen centre lies inside a
+        ' body's box; the highest index wins.
+        PCInfo.BodyName = "None"
+        For n As Integer = 0 To last
+            If DataBase.CB_StarModule(n).Drawable Then
+                If Not n = 0 Then
+                    ' Drawpt is the body's centre.
+                    Dim x0 As Integer = CInt(DataBase.CB_StarModule(n).Drawpt.X - (DataBase.CB_StarModule(n).DrawSz.X / 2))
+                    Dim x1 As Integer = CInt(DataBase.CB_StarModule(n).Drawpt.X + (DataBase.CB_StarModule(n).DrawSz.X / 2))
+                    Dim y0 As Integer = CInt(DataBase.CB_StarModule(n).Drawpt.Y - (DataBase.CB_StarModule(n).DrawSz.Y / 2))
+                    Dim y1 As Integer = CInt(DataBase.CB_StarModule(n).Drawpt.Y + (DataBase.CB_StarModule(n).DrawSz.Y / 2))
+
+                    If x0 < GameSize.X / 2 And x1 > GameSize.X / 2 And y0 < GameSize.Y / 2 And y1 > GameSize.Y / 2 Then
+                        PCInfo.BodyName = DataBase.CB_StarModule(n).Name
+                        Prompt = 2
+                        ' With Auto Cling on, flying over a body stops the ship by pausing the tick.
+                        If letstop Then paused = True
+                        CelestialBodyMenu.type = DataBase.CB_StarModule(n).Type
+                        PCInfo.Body = n
+                    End If
+                Else
+                    ' The star's box is its draw rectangle.
+                    Dim x0 As Integer = offset.X + 640 - (25 * scale)
+                    Dim x1 As Integer = offset.X + 640 - (25 * scale) + (50 * scale)
+                    Dim y0 As Integer = offset.Y + 360 - (25 * scale)
+                    Dim y1 As Integer = offset.Y + 360 - (25 * scale) + (50 * scale)
+
+                    If x0 < GameSize.X / 2 And x1 > GameSize.X / 2 And y0 < GameSize.Y / 2 And y1 > GameSize.Y / 2 Then
+                        PCInfo.BodyName = DataBase.CB_StarModule(n).Name
+                        Prompt = 1
+                        If letstop Then paused = True
+                        CelestialBodyMenu.type = DataBase.CB_StarModule(n).Type
+                        PCInfo.Body = n
+                    End If
+                End If
+            End If
+        Next
+
+        ' The map ends at 50000 either way; the warning fades in where Draw paints the dark bands.
+        If Math.Abs(offset.X) > 50000 Then
+            hvel = 0
+            If offset.X > 0 Then
+                offset.X = 50000
+            Else
+                offset.X = -50000
+            End If
+        End If
+        If Math.Abs(offset.Y) > 50000 Then
+            vvel = 0
+            If offset.Y > 0 Then
+                offset.Y = 50000
+            Else
+                offset.Y = -50000
+            End If
+        End If
+        If Math.Abs(offset.X) > 48000 Or Math.Abs(offset.Y) > 49000 Then
+            outofb = True
+            If fade < 1 Then fade += 0.02F
+        Else
+            outofb = False
+            fade = 0
+        End If
+    End Sub
 
     Public Overrides Sub Draw()
         ' Immediate mode draws in call order, so every later draw in this method overlays the
