@@ -344,7 +344,7 @@ Public Class DataBase
             .Colour = colour
             .Info = info
             .orbit = rnd.NextDouble() * Math.PI * 2
-            .Speed = If(type = 2, 0.005, If(dist > 0, 0.0005 * (170 / dist) ^ 1.5, 0))
+            .Speed = If(type = 2, 0.005, If(dist > 0, 0.00025 * (170 / dist) ^ 1.5, 0))
             .StartPOS = New Point(CInt(dist * Math.Cos(.orbit)), CInt(dist * Math.Sin(.orbit)))
             .RotationSpeed = CSng(rnd.NextDouble() * 0.02 - 0.01)
             .gastype = -1
