@@ -25,8 +25,28 @@ Public Class Orbit : Inherits BaseScreen
     ''' </summary>
     Public Shared Body As Integer = 0
 
-    Public Overrides Sub HandleInput()
+    Public Sub New()
+        Name = "Orbit"
+        State = ScreenState.Active
+        sters = NewSters(300)
+        pos = New Point(540, 260)
+        playerpos = New Point(pos.X + 282, pos.Y + 80)
+        speed = 1
+    End Sub
 
+    ''' <summary>
+    ''' Brings up the orbit menu on the first Update, so it is added, and drawn, after this screen.
+    ''' The ship marker goes round the body one step per tick, 200 px from its centre.
+    ''' </summary>
+    Public Overrides Sub Update()
+        If Not ScreenManager.Screens.Exists(Function(s) s.Name = "Omenu") Then ScreenManager.AddScreen(New Orbit_Menu)
+        AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
+        If AniTime > 2 Then
+            AniTime = 0
+            degrees = (degrees + speed) Mod 360
+            rota = degrees * Math.PI / 180
+            playerpos = New Point(pos.X + 100 + Math.Cos(rota) * 200 - 18, pos.Y + 100 + Math.Sin(rota) * 200 - 20)
+        End If
     End Sub
 
     Public Overrides Sub Draw()

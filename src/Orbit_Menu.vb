@@ -27,6 +27,37 @@ Public Class Orbit_Menu
 
     Private infoshow As Boolean
 
+    ''' <summary>
+    ''' Reads PCInfo.Body (the callers set Orbit.Body after creating Orbit). Entry 2 (land) is
+    ''' enabled only on a landable body, and the selection starts on the first enabled entry.
+    ''' </summary>
+    Public Sub New()
+        Name = "Omenu"
+        State = ScreenState.Active
+        Entries = New List(Of MenuEntry)
+        Sattelites = New List(Of MenuEntry)
+        SattMenu = New List(Of MenuEntry)
+        AddEntry("Satellites", True)
+        AddEntry("Info", True)
+        AddEntry("Land", True)
+        AddEntry("Leave Orbit", True)
+        Sattmy("Back", True)
+        Sattmy("Land", True)
+        Sattmy("Info", True)
+        ' The box Draw puts behind the list starts at y 270, where the first entry goes.
+        MenuPos = New Vector2(570, 250)
+        loadsatts()
+        Select Case PCInfo.StarName
+            Case "Sun"
+                Entries(2).Enabled = DataBase.CB_SunSS(PCInfo.Body).landable
+            Case Else
+                Entries(2).Enabled = DataBase.CB_StarModule(PCInfo.Body).landable
+        End Select
+        While Not Entries(MenuSelect).Enabled
+            MenuSelect += 1
+        End While
+    End Sub
+
     Public Sub AddEntry(ByVal text As String, ByVal enabled As Boolean)
         Dim c As New MenuEntry
         With c
@@ -144,8 +175,8 @@ Public Class Orbit_Menu
                     Select Case MenuSelect
                         Case 0
                             ' Entering the satellite list re-checks entries 0 and 2 for the
-                            ' current body. The landable check runs last, so its MenuSelect value
-                            ' is the one kept.
+                            ' current body. MenuSelect then indexes the satellite list, so it
+                            ' starts on its first entry.
                             which = 1
                             tempval = PCInfo.Body
                             Select Case PCInfo.StarName
@@ -184,6 +215,7 @@ Public Class Orbit_Menu
                                     End If
 
                             End Select
+                            MenuSelect = 0
                         ' This toggles the top info bar drawn in Draw.
                         Case 1
                             If infoshow = False Then
@@ -256,6 +288,7 @@ Public Class Orbit_Menu
                                     Orbit.Body = t
                                     PCInfo.Body = t
                                     naame = i
+                                    PCInfo.BodyName = naame
                                     which = 2
                                     MenuSelect = 0
                                     Exit For
@@ -267,6 +300,7 @@ Public Class Orbit_Menu
                                     Orbit.Body = t
                                     PCInfo.Body = t
                                     naame = i
+                                    PCInfo.BodyName = naame
                                     which = 2
                                     MenuSelect = 0
                                     Exit For
@@ -311,6 +345,7 @@ Public Class Orbit_Menu
                                     parcb = DataBase.CB_SunSS(PCInfo.Body).parint
                                     Orbit.Body = parcb
                                     PCInfo.Body = parcb
+                                    PCInfo.BodyName = DataBase.CB_SunSS(parcb).Name
                                     which = 0
                                     MenuSelect = 0
                                     loadsatts()
@@ -330,6 +365,7 @@ Public Class Orbit_Menu
                                     parstar = DataBase.CB_StarModule(PCInfo.Body).parint
                                     Orbit.Body = parstar
                                     PCInfo.Body = parstar
+                                    PCInfo.BodyName = DataBase.CB_StarModule(parstar).Name
                                     which = 0
                                     MenuSelect = 0
                                     loadsatts()
