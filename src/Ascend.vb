@@ -24,6 +24,40 @@ Public Class Ascend
     ''' </summary>
     Dim sters() As Rectangle
 
+    ''' <summary>
+    ''' The reverse of Descend: the probe leaves the body's centre and grows on its way back to
+    ''' the craft.
+    ''' </summary>
+    Public Sub New()
+        Name = "Ascend"
+        State = ScreenState.Active
+        sters = NewSters(300)
+        pos = New Point(540, 260)
+        playerpos = New Point(900, 200)
+        probeposs = New Point(pos.X + 100, pos.Y + 100)
+        probepos = New Point(400, 400)
+        degrees = 0
+        defaultsize = 200
+        expo = 1
+    End Sub
+
+    ''' <summary>
+    ''' One step per tick; once the probe reaches the craft it hands over to Orbit as Enter does.
+    ''' </summary>
+    Public Overrides Sub Update()
+        AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
+        If AniTime > 2 Then
+            AniTime = 0
+            degrees += 1
+            probepos = New Point(probepos.X - 1, probepos.Y - 1)
+            probeposs = New Point(playerpos.X + (pos.X + 100 - playerpos.X) * probepos.X / 400, playerpos.Y + (pos.Y + 100 - playerpos.Y) * probepos.X / 400)
+            If probepos.X <= 0 Then
+                ScreenManager.AddScreen(New Orbit())
+                ScreenManager.UnloadScreen("Ascend")
+            End If
+        End If
+    End Sub
+
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Keys.Enter) Then
             ' Orbit is added before this screen is unloaded. The name passed to UnloadScreen has

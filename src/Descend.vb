@@ -15,6 +15,43 @@ Public Class Descend
     Dim defaultsize As Integer
     Dim expo As Integer
     Dim sters As Rectangle()
+
+    ''' <summary>
+    ''' The body sits where Orbit drew it; the probe leaves the craft above it and heads for the
+    ''' body's centre, shrinking as probepos grows.
+    ''' </summary>
+    Public Sub New()
+        Name = "Descend"
+        State = ScreenState.Active
+        sters = NewSters(300)
+        pos = New Point(540, 260)
+        playerpos = New Point(900, 200)
+        probeposs = playerpos
+        probepos = Point.Zero
+        degrees = 0
+        defaultsize = 200
+        expo = 1
+    End Sub
+
+    ''' <summary>
+    ''' One step per tick: the craft turns, the probe moves a 400th of the way to the body's centre
+    ''' and shrinks; at the end it hands over to the surface as Enter does.
+    ''' </summary>
+    Public Overrides Sub Update()
+        AniTime += GameTime.ElapsedGameTime.TotalMilliseconds
+        If AniTime > 2 Then
+            AniTime = 0
+            degrees += 1
+            probepos = New Point(probepos.X + 1, probepos.Y + 1)
+            probeposs = New Point(playerpos.X + (pos.X + 100 - playerpos.X) * probepos.X / 400, playerpos.Y + (pos.Y + 100 - playerpos.Y) * probepos.X / 400)
+            If probepos.X >= 400 Then
+                ScreenManager.AddScreen(New Landing)
+                ScreenManager.AddScreen(New GenerateTerrain)
+                ScreenManager.UnloadScreen("Descend")
+            End If
+        End If
+    End Sub
+
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Keys.Enter) Then
             ' Both screens are added before this one unloads itself.

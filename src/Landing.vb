@@ -33,6 +33,73 @@ Public Class Landing
     Dim dir As Boolean
     Dim ddebud As Integer
 
+    ''' <summary>
+    ''' Built before GenerateTerrain, which reads atmosphere and weather. The probe starts at rest
+    ''' at height 30000 over column 50000, near the monoliths.
+    ''' </summary>
+    Public Sub New()
+        Name = "Landing"
+        State = ScreenState.Active
+        Dim b As SolarBody
+        If PCInfo.StarName = "Sun" Then b = CB_SunSS(PCInfo.Body) Else b = CB_StarModule(PCInfo.Body)
+        atmosphere = b.atmosphere
+        weather = b.weather
+        Gravity = b.Gravity
+        AirFriction = b.AirFriction
+        tymescale = b.timescale
+        Height = 30000
+        Vel = Vector2.Zero
+        landed = False
+        released = False
+        Poof = False
+        Parachutu = 0
+        exx = 50000
+        colous = New Color(0, 0, 0, 0)
+        sters = NewSters(300)
+        tyme = 0
+        dir = GetRandom(0, 100) > 50
+    End Sub
+
+    ''' <summary>
+    ''' Each tick: the probe in flight gains Gravity; falling, it loses the drag of the air (thinner
+    ''' with height, as the sky in Draw) and of an open parachute. It falls by Vel.Y and drifts by Vel.X;
+    ''' back above its start height it returns to orbit with its cargo. The day turns and the
+    ''' dark of night grows in colous.
+    ''' </summary>
+    Public Overrides Sub Update()
+        AniTime += GameTime.ElapsedGameTime.TotalMilliseconds
+        If AniTime > 2 Then
+            AniTime = 0
+            If landed = False And released = False Then
+                Vel.Y += Gravity
+                If atmosphere And Vel.Y > 0 Then Vel.Y -= Vel.Y * (AirFriction + Parachutu) * Math.Max(0, 255 - Height / 100) / 255
+                Height -= Vel.Y
+                exx += Vel.X
+                If Height > 30000 Then
+                    ' The probe is back in orbit: the rover's docked ore (Ores(100 + j)) joins the
+                    ' ship's ores.
+                    For j = 0 To 30
+                        PlayerShit.Ores(j) += PlayerShit.Ores(100 + j)
+                        PlayerShit.Ores(100 + j) = 0
+                    Next
+                    ScreenManager.AddScreen(New Ascend)
+                    ScreenManager.UnloadScreen("Landing")
+                    ScreenManager.UnloadScreen("Genterr")
+                    ScreenManager.UnloadScreen("Weather")
+                End If
+            ElseIf landed Then
+                Vel.Y = 0
+            End If
+            Vel.X = 0
+
+            ' Day runs from sunrise at -1200 to sunset at 800, night from 800 until 2000.
+            tyme += tymescale
+            If tyme > 2000 Then tyme = -1200
+            If tyme > 800 And colous.A < 200 Then colous.A += 1
+            If tyme <= 800 And colous.A > 0 Then colous.A -= 1
+        End If
+    End Sub
+
     Public Overrides Sub HandleInput()
 
         ' Fuel is checked before consumption is subtracted, so the last burn can leave it below
