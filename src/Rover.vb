@@ -18,6 +18,8 @@ Public Class Rover
     Public Sub New()
         MyBase.Name = "Rover"
         MyBase.State = ScreenState.Active
+        ' stait is Shared and the last rover left it at 0.
+        stait = 1
 
         ' Ores and OresINT are shared, so every new Rover zeroes the counts left by the last one.
         ' Both hold 25 entries, 0 to 24.

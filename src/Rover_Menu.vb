@@ -18,6 +18,17 @@ Public Class Rover_Menu
 
     Public Shared type As Integer = 0
 
+    Public Sub New()
+        Name = "RoverMenu"
+        State = ScreenState.Active
+        Entries = New List(Of MenuEntry)
+        AddEntry("Solar Charge", True)
+        AddEntry("Mine", True)
+        AddEntry("Dock", True)
+        ' Draw starts the list at MenuPos.Y + 120: three rows 30 px apart inside the panel at y 195-320.
+        MenuPos = New Vector2(GameSize.X / 2, 95)
+    End Sub
+
     Public Sub AddEntry(ByVal text As String, ByVal enabled As Boolean)
         Dim c As New MenuEntry
         With c
