@@ -97,7 +97,7 @@ Public Class LandingTests
         Assert.DoesNotContain("Rover", Names())
         Assert.Equal(ore, PlayerShit.Ores.Skip(100).Take(24).ToArray())
         Assert.Equal(0, PlayerShit.Ores.Take(24).Sum())
-        ' A slow test frame may run two ticks of gravity for one of thrust (keys count once a frame).
+        ' A stronger engine keeps the climb short.
         PlayerShit.Thrust = 2
         Until(Function() Names().SequenceEqual({"Ascend"}), Keys.W)
         Assert.Equal(ore, PlayerShit.Ores.Take(24).ToArray())
