@@ -101,14 +101,15 @@ Public Class CelestialBodyMenu : Inherits BaseScreen
                             Case "Sun"
                                 Orbit_Menu.type = DataBase.CB_SunSS(PCInfo.Body).Type
                                 ' Copied before the system screen is unloaded so the orbit screen
-                                ' can start from the body's position.
-                                PCInfo.POS_CB = SunSS.offset
+                                ' can start from the body's position, as the offset at scale 30,
+                                ' the scale leaving orbit restores.
+                                PCInfo.POS_CB = New Point(SunSS.offset.X * 30 / SunSS.scale, SunSS.offset.Y * 30 / SunSS.scale)
                                 SunSS.freeze = False
                                 SunSS.scale = 1
                                 ScreenManager.UnloadScreen("SunSS")
                             Case Else
                                 Orbit_Menu.type = DataBase.CB_StarModule(PCInfo.Body).Type
-                                PCInfo.POS_CB = StarModule.offset
+                                PCInfo.POS_CB = New Point(StarModule.offset.X * 30 / StarModule.scale, StarModule.offset.Y * 30 / StarModule.scale)
                                 StarModule.freeze = False
                                 StarModule.scale = 1
                                 ScreenManager.UnloadScreen("StarModule")

@@ -56,6 +56,22 @@ Public Class HomeSystemTests
     End Sub
 
     <Fact>
+    Public Sub OrbitEnteredAtAnyZoomIsLeftOverTheBody()
+        Home()
+        SunSS.scale = 3
+        Dim p As Point = DataBase.CB_SunSS(3).Place()
+        SunSS.offset = New Point(-p.X * 3, -p.Y * 3)
+        Frame()
+        Press(Keys.Enter) : Press(Keys.Enter)
+        Frame()
+        Assert.Equal({"Orbit", "Omenu"}, Names())
+        Press(Keys.Up) : Press(Keys.Enter)
+        Frame()
+        Assert.Equal({"SunSS"}, Names())
+        Assert.Equal("Earth", PCInfo.BodyName)
+    End Sub
+
+    <Fact>
     Public Sub GalaxyMapHyperdrivesToAStarAndBackToTheSun()
         Home()
         Dim a As Star = Stars.Locations(1)
