@@ -120,34 +120,19 @@ Public Class StarModule : Inherits BaseScreen
                 End If
             End If
 
-            ' Zooming out stops at scale 1 and rebuilds offset from offsetRAW.
-            If Input.KeyPressed(Keys.O) And scale > 1 Then
+            ' Zooming rebuilds offset from offsetRAW and stops at scale 1; with Shift held it
+            ' repeats every frame.
+            If (Input.KeyPressed(Keys.O) Or Input.KeyDown(Keys.LeftShift) And Input.KeyDown(Keys.O)) And scale > 1 Then
                 scale -= 1
                 offset.X = offsetRAW.X * scale
                 offset.Y = offsetRAW.Y * scale
                 paused = False
             End If
-            If Input.KeyPressed(Keys.P) Then
+            If Input.KeyPressed(Keys.P) Or Input.KeyDown(Keys.LeftShift) And Input.KeyDown(Keys.P) Then
                 scale += 1
                 offset.X = offsetRAW.X * scale
                 offset.Y = offsetRAW.Y * scale
                 paused = False
-            End If
-
-            ' With Shift held, zoom repeats every frame instead of once per press.
-            If Input.KeyDown(Keys.LeftShift) Then
-                If Input.KeyDown(Keys.O) And scale > 1 Then
-                    scale -= 1
-                    offset.X = offsetRAW.X * scale
-                    offset.Y = offsetRAW.Y * scale
-                    paused = False
-                End If
-                If Input.KeyDown(Keys.P) Then
-                    scale += 1
-                    offset.X = offsetRAW.X * scale
-                    offset.Y = offsetRAW.Y * scale
-                    paused = False
-                End If
             End If
 
             ' With several arrows held the last one checked sets dir.
