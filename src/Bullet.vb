@@ -26,9 +26,9 @@ Public Class Bullet
     Sub checkfor(ByVal target As Vector2, ByVal index As Integer)
         Dim size As Vector2
         If Owner = 0 Then
-            size = New Vector2(36, 40)
+            size = New Vector2(18, 20)
         ElseIf index >= 0 Then
-            size = New Vector2(50, 38)
+            size = New Vector2(25, 19)
         Else
             size = New Vector2(132, 104)
         End If

@@ -198,8 +198,8 @@ Public Class Naming
             ScreenManager.AddScreen(New SunSS())
             SunSS.scene = True
             SunSS.freeze = True
-            ' A new game's view starts over the Sun, zoomed out, as the first game's does.
-            SunSS.scale = 0 : SunSS.offset = Point.Zero : SunSS.offsetRAW = Point.Zero
+            ' A new game's views start over the Sun, and a star's, zoomed out, as the first game's do.
+            SunSS.scale = 0 : SunSS.offset = Point.Zero : SunSS.offsetRAW = Point.Zero : StarModule.scale = 0 : StarModule.offset = Point.Zero : StarModule.offsetRAW = Point.Zero
             PlayerShit.Reset()
             PCInfo.Reset()
             ' This runs after PCInfo.Reset(), so whatever Reset leaves in Seed is the starting

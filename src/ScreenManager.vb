@@ -40,7 +40,7 @@ Public Class ScreenManager
 
     Public Sub Update()
         Added.Clear()
-        If Input.KeyPressed(Keys.H) And PlayerShit.HALP = False Then
+        If Input.KeyPressed(Keys.H) And PlayerShit.HALP = False And Not Screens.Exists(Function(s) s.Name = "Naming") Then
             PlayerShit.HALP = True
             PauseAll("HELP")
             AddScreen(New HELP)

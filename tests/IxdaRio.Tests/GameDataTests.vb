@@ -14,6 +14,7 @@ Public Class GameDataTests
     <Fact>
     Public Sub NewGameFromATypedSeedStartsAtTheSunWithEverythingReset()
         PlayerShit.Moneys = 5 : PlayerShit.fuel = 1 : PlayerShit.Upgrades(2) = True : PCInfo.StarName = "Kerbol"
+        StarModule.scale = 30 : StarModule.offset = New Point(900, -400) : StarModule.offsetRAW = New Point(30, -13)
         Dim naming As New Naming
         Start(naming)
         TypeSeed("AB")
@@ -25,14 +26,20 @@ Public Class GameDataTests
         Assert.False(PlayerShit.Upgrades(2))
         Assert.Equal("Sun", PCInfo.StarName)
         Assert.Equal("Earth", DataBase.CB_SunSS(3).Name)
+        ' The first arrival at a star zooms in on it, whatever the last game left.
+        Assert.Equal({0, 0, 0, 0, 0}, {StarModule.scale, StarModule.offset.X, StarModule.offset.Y, StarModule.offsetRAW.X, StarModule.offsetRAW.Y})
     End Sub
 
     <Fact>
-    Public Sub SeedTypingStopsAtTwentyAndBackspaceOnEmptyDoesNothing()
+    Public Sub SeedTypingTakesHStopsAtTwentyAndBackspaceOnEmptyDoesNothing()
         Dim naming As New Naming
         Start(naming)
         Press(Keys.Back)
         Assert.Equal("", CStr(Field(naming, "nayme")))
+        ' H is a seed letter here, not the help key.
+        TypeSeed("SHH")
+        Assert.Equal("SHH", CStr(Field(naming, "nayme")))
+        Assert.Equal({"Naming"}, Names())
         TypeSeed(New String("Q"c, 25))
         Assert.Equal(20, CStr(Field(naming, "nayme")).Length)
     End Sub

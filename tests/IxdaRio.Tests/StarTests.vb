@@ -126,17 +126,20 @@ Public Class StarTests
         Dim bt As New Battle, e = Battle.enemies(0)
         Battle.pos = e.location
         Dim hp = e.HP
-        Dim mine As New Bullet With {.Inuse = True, .loc = e.location + New Vector2(24, 18)}
+        Dim mine As New Bullet With {.Inuse = True, .loc = e.location + New Vector2(12, 9)}
         mine.checkfor(e.location, 0)
         Assert.True(Not mine.Inuse And e.HP = hp - PlayerShit.Damage And e.hit = 10 And PlayerShit.HP = 100)
-        Dim theirs As New Bullet With {.Owner = 0, .Inuse = True, .loc = e.location + New Vector2(17, 19)}
+        Dim theirs As New Bullet With {.Owner = 0, .Inuse = True, .loc = e.location + New Vector2(9, 10)}
         theirs.checkfor(Battle.pos, 0)
         Assert.True(Not theirs.Inuse And PlayerShit.HP = 95 And e.HP = hp - PlayerShit.Damage)
-        Dim miss As New Bullet With {.Inuse = True, .loc = e.location + New Vector2(26, 0)}
+        ' The boxes are the ships as Battle draws them: 25x19 a fighter, 18x20 the player.
+        Dim miss As New Bullet With {.Inuse = True, .loc = e.location + New Vector2(13, 0)}
         miss.checkfor(e.location, 0)
+        Dim theirMiss As New Bullet With {.Owner = 0, .Inuse = True, .loc = e.location + New Vector2(0, 11)}
+        theirMiss.checkfor(Battle.pos, 0)
         Dim ms As New Bullet With {.Inuse = True, .loc = New Vector2(640 + 66, 360 - 52)}
         ms.checkfor(New Vector2(640, 360), -1)
-        Assert.True(miss.Inuse And Not ms.Inuse And Battle.MS_HP = 50 - PlayerShit.Damage)
+        Assert.True(miss.Inuse And theirMiss.Inuse And PlayerShit.HP = 95 And Not ms.Inuse And Battle.MS_HP = 50 - PlayerShit.Damage)
         Assert.True(e.Bullets.All(Function(x) x.Owner = 0 And Not x.Inuse))
     End Sub
 
