@@ -306,7 +306,7 @@ Public Class DataBase
         Next
         With CB_SunSS(3)
             .hasocean = True
-            .oceanH = 400
+            .oceanH = 640
             .Colous(0) = Color.SkyBlue
             .Colous(1) = Color.DodgerBlue
             .Colous(2) = Color.RoyalBlue
@@ -422,7 +422,7 @@ Public Class DataBase
                     b.weather = rnd.Next(1, 5)
                     b.Colous(0) = New Color(rnd.Next(60, 200), rnd.Next(100, 220), rnd.Next(150, 256))
                     b.hasocean = rnd.Next(0, 2) = 1
-                    b.oceanH = rnd.Next(380, 430)
+                    b.oceanH = rnd.Next(610, 670)
                     b.Colous(1) = New Color(rnd.Next(0, 60), rnd.Next(60, 160), rnd.Next(150, 256))
                     b.Colous(2) = b.Colous(1) * 0.7F
                 End If

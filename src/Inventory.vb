@@ -103,7 +103,7 @@ Public Class Inventory : Inherits BaseScreen
         SpriteBatch.DrawString(Fonts.Arial_14, "Raft Upgrade: " & PlayerShit.HasFloatie, New Vector2(965, 165 - offset), Color.Black)
         ' & binds looser than + and *, so the maximum is computed first. For example, emax 5 gives
         ' 5 * 10 + 200 = 250.
-        SpriteBatch.DrawString(Fonts.Arial_14, "Battery: " & (PlayerShit.energy.ToString("0.00") * 10) & " / " & PlayerShit.emax * 10 + 200 & " mAh", New Vector2(965, 180 - offset), Color.Black)
+        SpriteBatch.DrawString(Fonts.Arial_14, "Battery: " & (PlayerShit.energy * 10).ToString("0.0") & " / " & PlayerShit.emax * 10 + 200 & " mAh", New Vector2(965, 180 - offset), Color.Black)
         SpriteBatch.DrawString(Fonts.Arial_14, "Solar Efficiency: " & PlayerShit.Chargerate, New Vector2(965, 195 - offset), Color.Black)
         SpriteBatch.DrawString(Fonts.Arial_14, "Power Usage: " & PlayerShit.UsageRate, New Vector2(965, 210 - offset), Color.Black)
         SpriteBatch.DrawString(Fonts.Arial_14, "Ore Chances: " & PlayerShit.MiningMult, New Vector2(965, 225 - offset), Color.Black)

@@ -32,6 +32,7 @@ Public Class Landing
     Public Shared tymescale As Single
     Dim dir As Boolean
     Dim ddebud As Integer
+    Dim fall As Single
 
     ''' <summary>
     ''' Built before GenerateTerrain, which reads atmosphere and weather. The probe starts at rest
@@ -73,7 +74,10 @@ Public Class Landing
             If landed = False And released = False Then
                 Vel.Y += Gravity
                 If atmosphere And Vel.Y > 0 Then Vel.Y -= Vel.Y * (AirFriction + Parachutu) * Math.Max(0, 255 - Height / 100) / 255
-                Height -= Vel.Y
+                ' Height is whole: the fraction of the fall is kept for the next tick, so a slow fall goes on.
+                fall += Vel.Y
+                Height -= Fix(fall)
+                fall -= Fix(fall)
                 exx += Vel.X
                 If Height > 30000 Then
                     ' The probe is back in orbit: the rover's docked ore (Ores(100 + j)) joins the

@@ -101,15 +101,15 @@ Public Class Rover
         SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 202, 142), Color.White)
         SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 200, 140), Color.Black)
 
-        ' The left column shows indices 0 to 12 and the right column 12 to 20. Thirteen rows of 10
+        ' The left column shows indices 0 to 12 and the right column 13 to 20. Thirteen rows of 10
         ' px fit the 140 px panel.
         For I = 0 To 12
             SpriteBatch.DrawString(Fonts.Arial_8, DataBase.OresINDEX(I).Name & ": ", New Vector2(0, I * 10), Color.White)
             SpriteBatch.DrawString(Fonts.Arial_8, OresINT(I).ToString, New Vector2(60, I * 10), Color.White)
-            If I < 9 Then
+            If I < 8 Then
 
-                SpriteBatch.DrawString(Fonts.Arial_8, DataBase.OresINDEX(I + 12).Name & ": ", New Vector2(100, I * 10), Color.White)
-                SpriteBatch.DrawString(Fonts.Arial_8, OresINT(I + 12).ToString, New Vector2(162, I * 10), Color.White)
+                SpriteBatch.DrawString(Fonts.Arial_8, DataBase.OresINDEX(I + 13).Name & ": ", New Vector2(100, I * 10), Color.White)
+                SpriteBatch.DrawString(Fonts.Arial_8, OresINT(I + 13).ToString, New Vector2(162, I * 10), Color.White)
             End If
 
         Next

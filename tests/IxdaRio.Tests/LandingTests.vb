@@ -119,6 +119,34 @@ Public Class LandingTests
         Assert.InRange(fall(3, False), 0.8F, 0.995F)
         Assert.True(Landing.Height < 0)
         Assert.InRange(fall(3, True), 0.2F, 0.75F)
+        ' Mars's chute holds the fall under half a pixel a tick, and the fall still goes on.
+        fall(4, True)
+        Landing.Height = 3000
+        Frames(300, Keys.Enter)
+        Assert.InRange(Landing.Height, 2750, 2950)
+    End Sub
+
+    <Fact>
+    Public Sub OceanWorldsAreMostlyLandAroundTheStart()
+        ' Earth, and the first generated ocean world: the sea fills the lows of the generated ground.
+        InOrbit(3)
+        PCInfo.Seed = 562121 : Stars.LoadDefaults()
+        Dim ocean = 0
+        Dim star = Enumerable.Range(10, 9000).First(Function(s)
+                                                         DataBase.LOAD_StarModule(s)
+                                                         ocean = Array.FindIndex(DataBase.CB_StarModule, Function(b) b IsNot Nothing AndAlso b.hasocean)
+                                                         Return ocean > 0
+                                                     End Function)
+        For Each world In {"Sun", Stars.Locations(star).Name}
+            PCInfo.StarName = world : PCInfo.Body = If(world = "Sun", 3, ocean)
+            Dim land = 0
+            For i = 1 To 60
+                Dim g As New GenerateTerrain
+                ' The probe's footprint at the start column meets ground above the sea.
+                If Enumerable.Range(50320, 15).Min(Function(x) GenerateTerrain.Terrain(x).Y) < GenerateTerrain.sl Then land += 1
+            Next
+            Assert.InRange(land, 31, 59)
+        Next
     End Sub
 
     <Fact>
