@@ -18,7 +18,7 @@ Public Class Credits
     Public Sub New()
         Name = "Credits"
         Entries = New List(Of MenuEntry)
-        For Each line In {GameVersion.GameName, "", "A 2D space game", "", "Programming, art and design", "The IxdaRio developers", "", "Built with MonoGame", "Fonts: DejaVu", "", "Thanks for playing!"}
+        For Each line In {GameVersion.GameName, "", "A 2D space game", "", "Programming, art and design", "The IxdaRio developers", "", "Built with MonoGame", "Fonts: DejaVu and Liberation", "", "Thanks for playing!"}
             AddEntry(line, True)
         Next
     End Sub
