@@ -17,6 +17,7 @@ Public Class Credits
     Dim sters(49) As Rectangle
     Public Sub New()
         Name = "Credits"
+        sters = NewSters(50)
         Entries = New List(Of MenuEntry)
         For Each line In {GameVersion.GameName, "", "A 2D space game", "", "Programming, art and design", "The IxdaRio developers", "", "Built with MonoGame", "Fonts: DejaVu and Liberation", "", "Thanks for playing!"}
             AddEntry(line, True)
