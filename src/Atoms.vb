@@ -39,41 +39,43 @@ Partial Public Class Atoms
         If Info.Mode = 2 Then
             thread1 = New Threading.Thread(AddressOf ThrdTsk)
             thread1.IsBackground = True
-            thread1.Start()
+            thread1.Start(0)
 
             thread2 = New Threading.Thread(AddressOf ThrdTsk)
             thread2.IsBackground = True
-            thread2.Start()
+            thread2.Start(1)
 
             thread3 = New Threading.Thread(AddressOf ThrdTsk)
             thread3.IsBackground = True
-            thread3.Start()
+            thread3.Start(2)
 
             thread4 = New Threading.Thread(AddressOf ThrdTsk)
             thread4.IsBackground = True
-            thread4.Start()
+            thread4.Start(3)
 
             thread5 = New Threading.Thread(AddressOf ThrdTsk)
             thread5.IsBackground = True
-            thread5.Start()
+            thread5.Start(4)
 
             thread6 = New Threading.Thread(AddressOf ThrdTsk)
             thread6.IsBackground = True
-            thread6.Start()
+            thread6.Start(5)
         End If
     End Sub
 
     ''' <summary>
-    ''' The step interval here is a fixed 60 ms, and the speed keys have no effect on it. Dead
-    ''' bodies are regenerated only in mode 0; in other modes they stay dead and are not drawn.
+    ''' The step interval here is a fixed 60 ms of real time, kept by each thread's own clock, and
+    ''' the speed keys have no effect on it. Thread thrd steps every sixth body from index thrd,
+    ''' so each body is stepped by one thread. Dead bodies are regenerated only in mode 0; in
+    ''' other modes they stay dead and are not drawn.
     ''' </summary>
     Public Sub ThrdTsk(ByVal thrd As Integer)
+        Dim clock As Stopwatch = Stopwatch.StartNew()
         While True
             If Not paused Then
-                AniTime += GameTime.ElapsedGameTime.TotalMilliseconds
-                If AniTime > 60 Then
-                    AniTime = 0
-                    For i = 0 To Bodies.Length - 1
+                If clock.ElapsedMilliseconds > 60 Then
+                    clock.Restart()
+                    For i = thrd To Bodies.Length - 1 Step 6
                         If Bodies(i).Dead = False Then
                             Bodies(i).Logik()
                         Else

@@ -24,15 +24,15 @@ Public Class NewGenerateTerrain
             ' moves one value.
             camera.X += 2
             If camera.X > 0 Then
-                If 321 > 320 - camera.X / 2 >= 0 Then
+                If 321 > 320 - camera.X / 2 And 320 - camera.X / 2 >= 0 Then
                     ' camera.Y follows the terrain height at the screen-centre column 320 -
                     ' camera.X / 2. That is the same column Draw marks in red.
                     camera.Y = 300 - (world(1).Values((320 - camera.X / 2))) + world(1).offset
                 ElseIf 640 - Math.Abs((camera.X) / 2) + 320 > 320 Then
-                    camera.Y = 300 + (world(0).offset) - (world(0).Values(640 - Math.Abs((camera.X / 2)) + 320)) + world(0).offset
+                    camera.Y = 300 - (world(0).Values(640 - Math.Abs((camera.X / 2)) + 320)) - world(0).offset
                 End If
             Else
-                If 320 + Math.Abs((camera.X / 2)) > 320 Then
+                If 320 + Math.Abs((camera.X / 2)) > 320 And 320 + Math.Abs((camera.X / 2)) <= 639 Then
                     camera.Y = 300 - (world(1).Values((320 + Math.Abs((camera.X / 2))))) + world(1).offset
                 End If
             End If
@@ -40,8 +40,8 @@ Public Class NewGenerateTerrain
         If Input.KeyDown(Keys.D) Or Input.KeyDown(Keys.Right) Then
             camera.X -= 2
             'right 
-            If 320 + Math.Abs((camera.X / 2)) <= 640 Then
-                camera.Y = 300 - (world(2).Values((320 - camera.X / 2))) + world(2).offset
+            If 320 + Math.Abs((camera.X / 2)) <= 639 Then
+                camera.Y = 300 - (world(1).Values((320 - camera.X / 2))) + world(1).offset
             ElseIf 640 - Math.Abs(camera.X / 2) + 320 < 320 Then
                 camera.Y = 400 - (world(1).Values(640 - Math.Abs((camera.X / 2)) + 320)) + world(1).offset
             End If
@@ -109,13 +109,13 @@ Public Class NewGenerateTerrain
                     ElseIf biome < 70 Then
                         world(i).Values(a) -= Math.Log(a + 1)
                     ElseIf biome < 80 Then
-                        world(i).Values(a) += Math.Sin(a + 1 Mod repeating)
+                        world(i).Values(a) += Math.Sin((a + 1) Mod repeating)
                     ElseIf biome < 90 Then
-                        world(i).Values(a) -= Math.Sin(a + 1 Mod repeating)
+                        world(i).Values(a) -= Math.Sin((a + 1) Mod repeating)
                     ElseIf biome < 100 Then
-                        world(i).Values(a) += Math.Cos(a + 1 Mod repeating)
+                        world(i).Values(a) += Math.Cos((a + 1) Mod repeating)
                     ElseIf biome < 110 Then
-                        world(i).Values(a) -= Math.Cos(a + 1 Mod repeating)
+                        world(i).Values(a) -= Math.Cos((a + 1) Mod repeating)
                     ElseIf biome < 120 Then
                         world(i).Values(a) += Math.Sin((a + 1))
                     ElseIf biome < 130 Then

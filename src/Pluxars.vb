@@ -61,16 +61,16 @@ Public Class Pluxars
                 ' Infinity or NaN, which the velocity checks below absorb. Sizes 10 and 20 at
                 ' distance 100 give 6.674*200/1000, about 1.33.
                 Gravitational = 6.674 * (Atoms.Bodies(i).Size * Size) / currentmember ^ 1.5
-                ' The force is split so FX + FY equals Gravitational: k=2, l=8 gives FY=0.25G and
-                ' FX=0.75G. When k equals l neither branch runs, and FX and FY keep the previous
-                ' body's values (0 on the first).
+                ' The force is split so FX + FY equals Gravitational, the larger part along the
+                ' longer side: k=2, l=8 gives FX=0.125G and FY=0.875G, and k equal to l gives
+                ' half each.
                 If k / l < 1 Then
                     'V = A +  B - VECTOR DIMENSIONS
-                    FY = (Gravitational * k / l)
-                    FX = Gravitational - FY
-                ElseIf k / l > 1 Then
-                    FX = (Gravitational / (k / l))
+                    FX = (Gravitational * k / l) / 2
                     FY = Gravitational - FX
+                Else
+                    FY = (Gravitational / (k / l)) / 2
+                    FX = Gravitational - FY
                 End If
                 'FORCE DIRECTION INTO X AND Y VECTOR
                 If LouX > Atoms.Bodies(i).LouX Then

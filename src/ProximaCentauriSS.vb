@@ -28,8 +28,7 @@ Public Class ProximaCentauriSS
         If Not freeze Then
 
             If Input.KeyDown(Keys.W) Then
-                ' Panning adds scale to offset and 1 to offsetRAW, so offset stays equal to
-                ' offsetRAW times scale.
+                ' Panning adds scale to offset, one unit at this zoom, and 1 to offsetRAW.
                 offset.Y += scale
                 offsetRAW.Y += 1
                 paused = False
@@ -64,31 +63,33 @@ Public Class ProximaCentauriSS
             ' Zooming out stops at scale 1.
             If Input.KeyPressed(Keys.O) And scale > 1 Then
                 scale -= 1
-                ' Zooming rebuilds offset from offsetRAW times the new scale. For example,
-                ' offsetRAW.X of 4 at scale 3 gives offset.X 12, and pressing P then gives 16.
-                offset.X = offsetRAW.X * scale
-                offset.Y = offsetRAW.Y * scale
+                ' Zooming scales offset by the new scale over the old, so the distance flown is
+                ' kept. For example, offset.X of 12 at scale 3 gives 8 at scale 2, and pressing P
+                ' then gives 12 again.
+                offset.X = offset.X * scale / (scale + 1)
+                offset.Y = offset.Y * scale / (scale + 1)
                 paused = False
             End If
             If Input.KeyPressed(Keys.P) Then
                 scale += 1
-                offset.X = offsetRAW.X * scale
-                offset.Y = offsetRAW.Y * scale
+                offset.X = offset.X * scale / (scale - 1)
+                offset.Y = offset.Y * scale / (scale - 1)
                 paused = False
             End If
 
-            ' With Shift held, zoom repeats every frame instead of once per press.
+            ' With Shift held, zoom repeats every frame instead of once per press; the frame of
+            ' the press has zoomed already.
             If Input.KeyDown(Keys.LeftShift) Then
-                If Input.KeyDown(Keys.O) And scale > 1 Then
+                If Input.KeyDown(Keys.O) And Not Input.KeyPressed(Keys.O) And scale > 1 Then
                     scale -= 1
-                    offset.X = offsetRAW.X * scale
-                    offset.Y = offsetRAW.Y * scale
+                    offset.X = offset.X * scale / (scale + 1)
+                    offset.Y = offset.Y * scale / (scale + 1)
                     paused = False
                 End If
-                If Input.KeyDown(Keys.P) Then
+                If Input.KeyDown(Keys.P) And Not Input.KeyPressed(Keys.P) Then
                     scale += 1
-                    offset.X = offsetRAW.X * scale
-                    offset.Y = offsetRAW.Y * scale
+                    offset.X = offset.X * scale / (scale - 1)
+                    offset.Y = offset.Y * scale / (scale - 1)
                     paused = False
                 End If
             End If
@@ -191,9 +192,9 @@ Public Class ProximaCentauriSS
             aminate += 1
             If aminate = 20 Then aminate = 0
          
-            ' Thrust moves only offset, not offsetRAW, so the next zoom rebuilds offset from
-            ' offsetRAW and scale alone. Offset moves opposite to the ship: positive vvel pushes
-            ' the world down, so the ship appears to rise.
+            ' Thrust moves only offset, not offsetRAW; a zoom scales offset, so the distance
+            ' flown is kept. Offset moves opposite to the ship: positive vvel pushes the world
+            ' down, so the ship appears to rise.
             offset.Y += vvel
             offset.X -= hvel
             ' Thrust changes velocity in steps of 1 and drag removes 0.5 per tick, so velocity is

@@ -24,27 +24,30 @@ Public Class RC_Main
 
     Dim amination As Integer = 0
     Public Shared openness As Integer
-    Public Shared player As Rectangle
+    ' The figure starts standing as in TC_Main, so it fits the 150-wide door zones.
+    Public Shared player As Rectangle = TC_Main.Standing
 
     Public Shared ScrollColour As Color
     Sub New()
         Me.Name = "RC_Main"
         Me.State = ScreenState.Active
 
-        ' Player is Shared and starts as a zero rectangle, so 230 passes give Y 460, Width 230 and
-        ' Height 460, as each Integer add of 2.2 rounds to 2.
+        ' Player is Shared and starts as TC_Main.Standing, so 10 passes give Y 460, Width 44 and
+        ' Height 116, as each Integer add of 2.2 rounds to 2.
         Do
             player.Y += 2
             player.Width += 1
             player.Height += 2.2
         Loop Until player.Y = 460
-
+        ' Draw writes the headline every frame, so it must not be Nothing.
+        ScrollText = News_Generic.TradeCentre()
+        ScrollColour = Color.Yellow
     End Sub
 
     Public Overrides Sub HandleInput()
 
         If (Input.KeyPressed(Keys.D) Or Input.KeyPressed(Keys.Right)) And player.X < 1260 And player.Y = 460 Then
-            ' With Width 230 each press moves 2 + (230 - 40) / 2 = 97 pixels; the Y = 460 check
+            ' With Width 44 each press moves 2 + (44 - 40) / 2 = 4 pixels; the Y = 460 check
             ' blocks walking off the floor line.
             player.X += 2 + ((player.Width - 40) / 2)
             ' walking is Integer, so True stores -1; Draw only tests for nonzero.

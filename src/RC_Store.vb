@@ -56,16 +56,17 @@ Public Class RC_Store
             End If
         End If
         If Input.KeyPressed(Keys.A) Or Input.KeyPressed(Keys.Left) Then
-            ' A sale needs at least one held, so the count never goes below zero.
+            ' A sale needs at least one held, so the count never goes below zero. It pays the
+            ' sell price shown in the right column.
             If PlayerShit.Ores(Abs(push / 31)) > 0 Then
-                PlayerShit.Moneys += DataBase.OresINDEX(Abs(push / 31)).Value
+                PlayerShit.Moneys += DataBase.OresINDEX(Abs(push / 31)).SValue
                 PlayerShit.Ores(Abs(push / 31)) -= 1
             End If
         End If
         If (Input.KeyPressed(Keys.W) Or Input.KeyPressed(Keys.Up)) And push < 0 Then push += 31
-        ' Down stops once push reaches 31 * -(Count - 4), so the lowest row reached is Count - 4.
-        ' With 10 entries, push bottoms out at -186, which is row 6.
-        If (Input.KeyPressed(Keys.S) Or Input.KeyPressed(Keys.Down)) And push > 31 * -(Entries.Count - 4) Then push -= 31
+        ' Down stops once push reaches 31 * -(Count - 1), so the lowest row reached is the last.
+        ' With 10 entries, push bottoms out at -279, which is row 9.
+        If (Input.KeyPressed(Keys.S) Or Input.KeyPressed(Keys.Down)) And push > 31 * -(Entries.Count - 1) Then push -= 31
         If Input.KeyPressed(Keys.Escape) Then
             ScreenManager.AddScreen(New TC_Main)
             TC_Main.entering = -2
@@ -161,8 +162,8 @@ Public Class RC_Store
         ' The header is drawn after the rows so it covers anything under y = 29.
         SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 540, 29), Color.White)
         SpriteBatch.DrawString(Fonts.Arial_14, "Funds: $" & PlayerShit.Moneys.ToString("0.00"), New Vector2(1, 5), Color.Black)
-        SpriteBatch.DrawString(Fonts.Arial_16, "Buy", New Vector2(200 - Fonts.Arial_14.MeasureString("Buy").X, 5), Color.Black)
-        SpriteBatch.DrawString(Fonts.Arial_16, "Sell", New Vector2(490 - Fonts.Arial_14.MeasureString("Sell").X, 5), Color.Black)
+        SpriteBatch.DrawString(Fonts.Arial_16, "Buy", New Vector2(200 - Fonts.Arial_16.MeasureString("Buy").X, 5), Color.Black)
+        SpriteBatch.DrawString(Fonts.Arial_16, "Sell", New Vector2(490 - Fonts.Arial_16.MeasureString("Sell").X, 5), Color.Black)
         SpriteBatch.DrawString(Fonts.Arial_16, "On Ship", New Vector2(300, 5), Color.Black)
         SpriteBatch.Draw(Textures.Null, New Rectangle(540, 0, 1, 720), Color.Black)
 

@@ -56,7 +56,7 @@ Public Class SunSS
 
     Public Overrides Sub HandleInput()
         If Not freeze Then
-            ' Panning adds scale to offset and 1 to offsetRAW, so offset stays offsetRAW times scale.
+            ' Panning adds scale to offset, one unit at this zoom, and 1 to offsetRAW.
             If Input.KeyDown(Keys.W) Then
                 offset.Y += scale
                 offsetRAW.Y += 1
@@ -80,18 +80,18 @@ Public Class SunSS
 
             If Input.KeyPressed(Keys.Space) Then paused = Not paused
 
-            ' Zooming rebuilds offset from offsetRAW and stops at scale 1; with Shift held it
-            ' repeats every frame.
+            ' Zooming scales offset by the new scale over the old, so the distance flown is kept,
+            ' and stops at scale 1; with Shift held it repeats every frame.
             If (Input.KeyPressed(Keys.O) Or Input.KeyDown(Keys.LeftShift) And Input.KeyDown(Keys.O)) And scale > 1 Then
                 scale -= 1
-                offset.X = offsetRAW.X * scale
-                offset.Y = offsetRAW.Y * scale
+                offset.X = offset.X * scale / (scale + 1)
+                offset.Y = offset.Y * scale / (scale + 1)
                 paused = False
             End If
             If Input.KeyPressed(Keys.P) Or Input.KeyDown(Keys.LeftShift) And Input.KeyDown(Keys.P) Then
                 scale += 1
-                offset.X = offsetRAW.X * scale
-                offset.Y = offsetRAW.Y * scale
+                offset.X = offset.X * scale / (scale - 1)
+                offset.Y = offset.Y * scale / (scale - 1)
                 paused = False
             End If
 

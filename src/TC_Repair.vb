@@ -10,6 +10,8 @@ Public Class TC_Repair
     Private MenuSize As Vector2
     Private MenuPos As Vector2
     Private rotation As Single
+    ' The Start button's state in the last frame, so holding it acts once, as Enter does.
+    Private LastStart As ButtonState
 
     Sub New()
         Name = "TC_Repair"
@@ -58,38 +60,45 @@ Public Class TC_Repair
         End If
 
 
-        If Input.KeyPressed(Keys.Enter) Or GamePad.GetState(PlayerIndex.One).Buttons.Start = ButtonState.Pressed Then
+        If Input.KeyPressed(Keys.Enter) Or (GamePad.GetState(PlayerIndex.One).Buttons.Start = ButtonState.Pressed And LastStart = ButtonState.Released) Then
             ' The case numbers must match the order the entries were added: repair, fuel, probes,
             ' exit.
             Select Case MenuSelect
                 Case 0 'fix
                     ' Repair costs $10 per missing hull point, so HPmax 100 and HP 70 costs $300.
                     ' The charge must come before HP is restored, because it reads the missing
-                    ' amount.
-                    PlayerShit.Moneys -= 10 * (PlayerShit.HPmax - PlayerShit.HP)
-                    PlayerShit.HP = PlayerShit.HPmax
-                    Entries(0).Enabled = False
-                    ' After a purchase the cursor jumps to Exit so it never rests on the entry
-                    ' that was just disabled.
-                    MenuSelect = 3
+                    ' amount. Each service needs funds of at least its price, as in the store.
+                    If 10 * (PlayerShit.HPmax - PlayerShit.HP) <= PlayerShit.Moneys Then
+                        PlayerShit.Moneys -= 10 * (PlayerShit.HPmax - PlayerShit.HP)
+                        PlayerShit.HP = PlayerShit.HPmax
+                        Entries(0).Enabled = False
+                        ' After a purchase the cursor jumps to Exit so it never rests on the entry
+                        ' that was just disabled.
+                        MenuSelect = 3
+                    End If
                 Case 1 'fuel
-                    PlayerShit.ShipFuel = PlayerShit.ShipFuelmax
-                    PlayerShit.Moneys -= 100
-                    Entries(1).Enabled = False
-                    MenuSelect = 3
+                    If 100 <= PlayerShit.Moneys Then
+                        PlayerShit.ShipFuel = PlayerShit.ShipFuelmax
+                        PlayerShit.Moneys -= 100
+                        Entries(1).Enabled = False
+                        MenuSelect = 3
+                    End If
                 Case 2 'probes
                     ' Probes cost $100 each to refill up to six, so holding 2 costs $400. The
                     ' price is taken before the count is reset.
-                    PlayerShit.Moneys -= 600 - PlayerShit.probes * 100
-                    PlayerShit.probes = 6
-                    Entries(2).Enabled = False
-                    MenuSelect = 3
+                    If 600 - PlayerShit.probes * 100 <= PlayerShit.Moneys Then
+                        PlayerShit.Moneys -= 600 - PlayerShit.probes * 100
+                        PlayerShit.probes = 6
+                        Entries(2).Enabled = False
+                        MenuSelect = 3
+                    End If
                 Case 3 'Exit
                     ScreenManager.AddScreen(New TC_Main)
                     TC_Main.entering = -4
                     ScreenManager.UnloadScreen("TC_Repair")
             End Select
         End If
+        LastStart = GamePad.GetState(PlayerIndex.One).Buttons.Start
     End Sub
     Public Overrides Sub Update()
         Me.AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds

@@ -210,9 +210,9 @@ Public Class TC_Upgrade
             Case 2
                 'upgrades
                 For i As Integer = 4 To 7
-                    ' Every row in this category is gated on the EngineReq of entry 4 against the
-                    ' current EngineType.
-                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).Material_ > PlayerShit.Ores(DataBase.Upgrades(i).Material) Or DataBase.Upgrades(4).EngineReq > PlayerShit.EngineType Then
+                    ' Each row in this category is gated on its own EngineReq against the current
+                    ' EngineType.
+                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).Material_ > PlayerShit.Ores(DataBase.Upgrades(i).Material) Or DataBase.Upgrades(i).EngineReq > PlayerShit.EngineType Then
                         AddEntry(DataBase.Upgrades(i).Name, False)
                     Else
                         AddEntry(DataBase.Upgrades(i).Name, True)

@@ -4,7 +4,7 @@ Imports Microsoft.Xna.Framework.Graphics
 Public Class TestScreen
     Inherits BaseScreen
     Private TestText As String = "Hello, this is a test of draw order values!", TextPos As Vector2
-    Private IsAlive As Boolean
+    Private IsAlive As Boolean = True
     Private LifeSpan As Double
     Public Overrides Sub Update()
         ' Adds elapsed milliseconds until 5000 (five seconds) is reached, then clears IsAlive.

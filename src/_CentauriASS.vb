@@ -275,7 +275,7 @@ Public Class αCentauriASS
                           New Rectangle(1 + ((1 * 18) + 1 * 129), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 21 - (1 - 1 * 1)),
                           Color.White,
                           0.0!, New Vector2(0, 0),
-                          SpriteEffects.FlipHorizontally, 0.0!)
+                          SpriteEffects.FlipVertically, 0.0!)
                     Else
                         SpriteBatch.Draw(
                           Textures.SS,
@@ -283,7 +283,7 @@ Public Class αCentauriASS
                           New Rectangle(1 + ((1 * 18) + 1 * 167), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 22 - (1 - 1 * 1)),
                           Color.White,
                           0.0!, New Vector2(0, 0),
-                          SpriteEffects.FlipHorizontally, 0.0!)
+                          SpriteEffects.FlipVertically, 0.0!)
                     End If
                 Case 3
                     If aminate > 10 Then

@@ -141,6 +141,19 @@ Public Class HomeSystemTests
     End Sub
 
     <Fact>
+    Public Sub ZoomKeepsTheDistanceFlown()
+        Home()
+        Frame()
+        Frames(5, Keys.Up)
+        Frames(20)
+        Dim flown As Point = SunSS.offset
+        Assert.True(flown.Y > 0)
+        Press(Keys.O)
+        Assert.Equal(29, SunSS.scale)
+        Assert.Equal(CInt(flown.Y * 29 / 30), SunSS.offset.Y)
+    End Sub
+
+    <Fact>
     Public Sub ShipStopsAtTheEdgeWithAWarning()
         Dim s As SunSS = Home()
         SunSS.offset = New Point(49990, 0)

@@ -46,6 +46,8 @@ Public Class LandingTests
         Dim ship As Point = Field(ScreenManager.Screens(0), "playerpos")
         Frames(5)
         Assert.NotEqual(ship, Field(ScreenManager.Screens(0), "playerpos"))
+        ' A body that cannot be landed on still opens its list on the first moon.
+        DataBase.CB_SunSS(3).landable = False
         Press(Keys.Enter)
         Assert.Equal("Moon", CType(Field(ScreenManager.Screens(1), "Sattelites"), List(Of MenuEntry))(0).Text)
         Press(Keys.Enter)

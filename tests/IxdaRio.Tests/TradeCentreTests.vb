@@ -68,13 +68,46 @@ Public Class TradeCentreTests
     End Sub
 
     <Fact>
+    Public Sub UpgradeRowsNeedTheirOwnEngine()
+        NewGame()
+        PlayerShit.Moneys = 60000 : PlayerShit.Ores(10) = 35 : PlayerShit.Ores(16) = 80
+        Dim shop = Door(1)
+        Press(Keys.Down) : Press(Keys.Enter)
+        Dim rows = CType(Field(shop, "Entries"), List(Of MenuEntry))
+        Assert.False(rows(0).Enabled)
+        Assert.True(rows(2).Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub OldHallAndStoreReachEveryDoorAndRowAndSellAtTheSellPrice()
+        NewGame()
+        Start(New RC_Main)
+        RC_Main.player.X = 160
+        Press(Keys.W)
+        Assert.Equal(1, RC_Main.entering)
+        Dim store As New RC_Store
+        Start(store)
+        Dim last As Integer = DataBase.OresINDEX.Length - 2
+        PlayerShit.Ores(last) = 1 : PlayerShit.Moneys = 0
+        For i = 1 To last + 2
+            Press(Keys.S)
+        Next
+        Assert.Equal(-31 * last, Field(store, "push"))
+        Press(Keys.A)
+        Assert.Equal(CInt(DataBase.OresINDEX(last).SValue), PlayerShit.Moneys)
+    End Sub
+
+    <Fact>
     Public Sub RepairTakesItsPrice()
         NewGame()
         PlayerShit.HP = 70
         Assert.IsType(Of TC_Repair)(Door(4))
         Press(Keys.Enter)
+        Assert.Equal({70.0F, 100.0F}, {PlayerShit.HP, PlayerShit.Moneys})
+        PlayerShit.Moneys = 500
+        Press(Keys.Enter)
         Assert.Equal(100.0F, PlayerShit.HP)
-        Assert.Equal(-200, PlayerShit.Moneys)
+        Assert.Equal(200, PlayerShit.Moneys)
         Press(Keys.Enter)
         Assert.Equal({"TC_Main"}, Names())
         Assert.Equal(-4, TC_Main.entering)
