@@ -10,7 +10,8 @@ Public Class Bullet
         loc.X += vel.X
         ' Y is subtracted, so a positive vel.Y moves the shot up the screen.
         loc.Y -= vel.Y
-        rot = Math.Atan2(loc.Y, loc.X)
+        ' The heading follows the velocity, as it was fired: Sin drives X and Cos drives Y.
+        rot = Math.Atan2(vel.X, vel.Y)
 
 
         ' Leaving the 1280x720 area frees the slot; points on the edge stay in use.

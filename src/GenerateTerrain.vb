@@ -391,49 +391,49 @@ Public Class GenerateTerrain : Inherits BaseScreen
                         End If
 
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Pandora" And PCInfo.StarName = "Alpha Centauri A" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 1)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Pandora monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex - 15, Landing.Height + Terrain(i).Y - 250, 164, 250), New Rectangle(127, 205, 26, 30), Color.White)
                                 If PlayerShit.Achievements(2) = 0 Then PlayerShit.Achievements(2) = 1 : PlayerShit.Moneys += 450 : PlayerShit.Ores(20) += 5 : PlayerShit.Parachutu += 0.3
                             End If
                         End If
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Bop" And PCInfo.StarName = "Kerbol" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 2)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Bop monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex, Landing.Height + Terrain(i).Y - 32, 19, 32), New Rectangle(178, 251, 19, 32), Color.White)
                                 If PlayerShit.Achievements(3) = 0 Then PlayerShit.Achievements(3) = 1 : PlayerShit.Moneys += 400 : PlayerShit.Ores(13) += 9 : PlayerShit.maxsped += 0.2
                             End If
                         End If
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Hel" And PCInfo.StarName = "Thanatos" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 3)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Hel monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex, Landing.Height + Terrain(i).Y - 30, 18, 30), New Rectangle(291, 315, 9, 15), Color.White)
                                 If PlayerShit.Achievements(4) = 0 Then PlayerShit.Achievements(4) = 1 : PlayerShit.Moneys += 666 : PlayerShit.Ores(4) += 5 : PlayerShit.Damage += 1
                             End If
                         End If
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Octopopoulos" And PCInfo.StarName = "Kalamari" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 4)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Kalamari monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex, Landing.Height + Terrain(i).Y - 30, 18, 30), New Rectangle(271, 315, 9, 15), Color.White)
                                 If PlayerShit.Achievements(5) = 0 Then PlayerShit.Achievements(5) = 1 : PlayerShit.Moneys += 800 : PlayerShit.Ores(14) += 1 : PlayerShit.HasFloatie = True
                             End If
                         End If
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Sovyett" And PCInfo.StarName = "Proletaria" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 5)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Proletaria monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex, Landing.Height + Terrain(i).Y - 30, 18, 30), New Rectangle(261, 315, 9, 15), Color.White)
                                 If PlayerShit.Achievements(6) = 0 Then PlayerShit.Achievements(6) = 1 : PlayerShit.Moneys += 0 : PlayerShit.Ores(0) += 10 : PlayerShit.Thrust += 0.1
                             End If
                         End If
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Blob" And PCInfo.StarName = "Blob" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 6)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Blob monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex, Landing.Height + Terrain(i).Y - 30, 18, 30), New Rectangle(281, 315, 9, 15), Color.White)
                                 If PlayerShit.Achievements(7) = 0 Then PlayerShit.Achievements(7) = 1 : PlayerShit.Moneys += 810.8 : PlayerShit.Ores(8) += 5 : PlayerShit.emax += 50
                             End If
                         End If
                         If DataBase.CB_StarModule(PCInfo.Body).Name = "Home" And PCInfo.StarName = "Bramenia" Then
-                            Dim ran As New System.Random(PCInfo.Seed)
+                            Dim ran As New System.Random(PCInfo.Seed + 7)
                             If i = 50000 + ran.Next(-10000, 10000) Then 'Home monolith
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(ex, Landing.Height + Terrain(i).Y - 30, 18, 30), New Rectangle(301, 315, 9, 15), Color.White)
                                 If PlayerShit.Achievements(8) = 0 Then PlayerShit.Achievements(8) = 1 : PlayerShit.Moneys += 0 : PlayerShit.Ores(0) += 0 : PlayerShit.energy = 10
@@ -672,7 +672,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
             SpriteBatch.Draw(Textures.SS, New Rectangle(1200, 0, 80, 80), New Rectangle(229, 420, 26, 26), Color.White)
             ' Assigning to Integer rounds Vel.Y. The needle turns |h| / 20 radians, so speed 20
             ' gives one radian.
-            Dim h As Integer = Landing.Vel.Y, hh As Integer = Landing.Vel.Y ^ 2
+            Dim h As Integer = Landing.Vel.Y, hh As Integer = Landing.Vel.Y
             SpriteBatch.Draw(Textures.SS, New Rectangle(1240, 40, 40, 1), New Rectangle(229, 449, 26, 1), Color.White, Math.Abs(h / 20), New Vector2(0, 0.5), SpriteEffects.None, 0)
             SpriteBatch.DrawString(Fonts.OCRAEXT8, "Velocity: " & vbNewLine & hh & "mps", New Vector2(1230, 10), Color.Red)
         End If

@@ -31,7 +31,7 @@ Public Class MainMenu
         Entries.Add(entry)
     End Sub
     Public Overrides Sub HandleInput()
-        If Input.KeyPressed(Keys.Up) Or Input.KeyPressed(Keys.W) And slide >= 0 Then
+        If (Input.KeyPressed(Keys.Up) Or Input.KeyPressed(Keys.W)) And slide >= 0 Then
             MenuSelect -= 1
             ' Wraps to the last entry and skips disabled ones; at least one entry must be enabled,
             ' or this loop never ends.
@@ -41,7 +41,7 @@ Public Class MainMenu
                 If MenuSelect < 0 Then MenuSelect = Entries.Count - 1
             Loop
         End If
-        If Input.KeyPressed(Keys.Down) Or Input.KeyPressed(Keys.S) And slide >= 0 Then
+        If (Input.KeyPressed(Keys.Down) Or Input.KeyPressed(Keys.S)) And slide >= 0 Then
             MenuSelect += 1
             ' Wraps forward to the first entry, with the same need for an enabled entry.
             If MenuSelect > Entries.Count - 1 Then MenuSelect = 0

@@ -21,19 +21,19 @@ Public Class Name
             For r = 0 To Length
                 If r = 0 Then
                     If rnd.Next(0, 100) > 50 Then
-                        name += vow.Substring(rnd.Next(0, vow.Length - 1), 1).ToUpper
+                        name += vow.Substring(rnd.Next(0, vow.Length), 1).ToUpper
                     Else
-                        name += conso.Substring(rnd.Next(0, conso.Length - 1), 1).ToUpper
+                        name += conso.Substring(rnd.Next(0, conso.Length), 1).ToUpper
                         cons = False
                     End If
                 Else
                     ' After the first letter, vowels and consonants alternate. cons carries over
                     ' from the previous word.
                     If Not cons Then
-                        name += vow.Substring(rnd.Next(0, vow.Length - 1), 1)
+                        name += vow.Substring(rnd.Next(0, vow.Length), 1)
                         cons = True
                     Else
-                        name += conso.Substring(rnd.Next(0, conso.Length - 1), 1)
+                        name += conso.Substring(rnd.Next(0, conso.Length), 1)
                         cons = False
                     End If
                 End If

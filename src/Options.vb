@@ -69,7 +69,7 @@ Public Class Options
                         ' File.Delete does not throw for a missing file, so the Deleted marker
                         ' also appears when no save existed. Other failures are swallowed and
                         ' leave the text unchanged.
-                        IO.File.Delete("C:\Users\" & Environment.UserName & "\AppData\Roaming\EvraroGames\SpaceGame\Sav.evraro")
+                        IO.File.Delete(Save.loc & "Sav.evraro")
                         ' Append the marker only once so repeated presses don't stack it.
                         If Entries(2).Text.Contains("Deleted") = False Then
                             Entries(2).Text &= " - Deleted!"

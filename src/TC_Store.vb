@@ -165,8 +165,8 @@ Public Class TC_Store
         Next
         SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 540, 29), Color.White)
         SpriteBatch.DrawString(Fonts.Arial_14, "Funds: $" + PlayerShit.Moneys.ToString("0.00"), New Vector2(1, 5), Color.Black)
-        SpriteBatch.DrawString(Fonts.Arial_16, "Buy", New Vector2(200 - Fonts.Arial_14.MeasureString("Buy").X, 5), Color.Black)
-        SpriteBatch.DrawString(Fonts.Arial_16, "Sell", New Vector2(490 - Fonts.Arial_14.MeasureString("Sell").X, 5), Color.Black)
+        SpriteBatch.DrawString(Fonts.Arial_16, "Buy", New Vector2(200 - Fonts.Arial_16.MeasureString("Buy").X, 5), Color.Black)
+        SpriteBatch.DrawString(Fonts.Arial_16, "Sell", New Vector2(490 - Fonts.Arial_16.MeasureString("Sell").X, 5), Color.Black)
         SpriteBatch.DrawString(Fonts.Arial_16, "On Ship", New Vector2(300, 5), Color.Black)
         SpriteBatch.Draw(Textures.Null, New Rectangle(540, 0, 1, 720), Color.Black)
         SpriteBatch.End()
