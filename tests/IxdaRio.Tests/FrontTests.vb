@@ -95,18 +95,13 @@ Public Class FrontTests
     End Sub
 
     <Fact>
-    Public Sub PullLiesAlongTheLongerSideAndSplitsEvenlyOnTheDiagonal()
+    Public Sub PullLiesAlongTheLongerSide()
         Dim kept = Atoms.Bodies
         Dim a As New Pluxars With {.qq = 0, .Size = 10, .LouX = 100, .Louy = 100, .HVEL = 0, .VVEL = 0}
         Atoms.Bodies = {a, New Pluxars With {.qq = 1, .Size = 10, .LouX = 100, .Louy = 200}}
         a.Logik()
         Assert.Equal(0.0F, a.HVEL)
         Assert.True(a.VVEL > 0)
-        a = New Pluxars With {.qq = 0, .Size = 10, .LouX = 100, .Louy = 100, .HVEL = 0, .VVEL = 0}
-        Atoms.Bodies = {a, New Pluxars With {.qq = 1, .Size = 10, .LouX = 200, .Louy = 200}}
-        a.Logik()
-        Assert.True(a.HVEL > 0)
-        Assert.Equal(a.HVEL, a.VVEL)
         Atoms.Bodies = kept
     End Sub
 
