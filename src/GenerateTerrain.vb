@@ -672,9 +672,9 @@ Public Class GenerateTerrain : Inherits BaseScreen
             SpriteBatch.Draw(Textures.SS, New Rectangle(1200, 0, 80, 80), New Rectangle(229, 420, 26, 26), Color.White)
             ' Assigning to Integer rounds Vel.Y. The needle turns |h| / 20 radians, so speed 20
             ' gives one radian.
-            Dim h As Integer = Landing.Vel.Y, hh As Integer = Landing.Vel.Y
+            Dim h As Integer = Landing.Vel.Y
             SpriteBatch.Draw(Textures.SS, New Rectangle(1240, 40, 40, 1), New Rectangle(229, 449, 26, 1), Color.White, Math.Abs(h / 20), New Vector2(0, 0.5), SpriteEffects.None, 0)
-            SpriteBatch.DrawString(Fonts.OCRAEXT8, "Velocity: " & vbNewLine & hh & "mps", New Vector2(1230, 10), Color.Red)
+            SpriteBatch.DrawString(Fonts.OCRAEXT8, "Velocity: " & vbNewLine & h & "mps", New Vector2(1230, 10), Color.Red)
         End If
 
         SpriteBatch.End()

@@ -60,7 +60,8 @@ Public Class TC_Repair
         End If
 
 
-        If Input.KeyPressed(Keys.Enter) Or (GamePad.GetState(PlayerIndex.One).Buttons.Start = ButtonState.Pressed And LastStart = ButtonState.Released) Then
+        Dim start As ButtonState = GamePad.GetState(PlayerIndex.One).Buttons.Start
+        If Input.KeyPressed(Keys.Enter) Or (start = ButtonState.Pressed And LastStart = ButtonState.Released) Then
             ' The case numbers must match the order the entries were added: repair, fuel, probes,
             ' exit.
             Select Case MenuSelect
@@ -98,7 +99,7 @@ Public Class TC_Repair
                     ScreenManager.UnloadScreen("TC_Repair")
             End Select
         End If
-        LastStart = GamePad.GetState(PlayerIndex.One).Buttons.Start
+        LastStart = start
     End Sub
     Public Overrides Sub Update()
         Me.AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
