@@ -118,7 +118,7 @@ Partial Public Class Atoms
         End If
         If Input.KeyPressed(Keys.Escape) Then
             ScreenManager.UnloadScreen("Atoms")
-            ScreenManager.AddScreen(New Shite)
+            ScreenManager.AddScreen(New GameSelector)
             ' In mode 2 the program exits, which also ends the worker threads.
             If Info.Mode = 2 Then End
         End If

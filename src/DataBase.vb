@@ -21,7 +21,7 @@ Public Class DataBase
     ''' OresINDEX has 22 slots. ORESLOAD names only 0-20, so slot 21 gets a Value and SValue but no
     ''' Name.
     ''' </summary>
-    Public Shared OresINDEX(21) As Inxedi
+    Public Shared OresINDEX(21) As OreInfo
     ''' <summary>
     ''' Upgrades has 25 slots. UPGRADELOAD fills 0-23 and leaves slot 24 as freshly constructed.
     ''' </summary>
@@ -235,7 +235,7 @@ Public Class DataBase
     ''' </summary>
     Public Shared Sub ORESLOAD()
         For i = 0 To OresINDEX.Length - 1
-            OresINDEX(i) = New Inxedi()
+            OresINDEX(i) = New OreInfo()
         Next
         '--------------
 

@@ -62,7 +62,7 @@ Public Class MainMenu
                     ScreenManager.UnloadScreen("TitleScreen")
                     ScreenManager.UnloadScreen("MainMenu")
                     If debug = True Then
-                        ScreenManager.AddScreen(New Shite())
+                        ScreenManager.AddScreen(New GameSelector())
                     Else
                         ScreenManager.AddScreen(New Naming())
                     End If

@@ -84,7 +84,7 @@ Public Class FrontTests
 
     <Fact>
     Public Sub GameSelectorStartsTheSimulation()
-        Start(New Shite)
+        Start(New GameSelector)
         Press(Keys.Enter)
         Assert.Equal({"Atoms"}, Names())
         Assert.Equal(0, Info.Mode)

@@ -5,7 +5,7 @@ Imports Microsoft.Xna.Framework.Graphics
 Imports Microsoft.Xna.Framework.Input
 Imports Microsoft.Xna.Framework.Media
 
-Public Class Shite
+Public Class GameSelector
     Inherits BaseScreen
 
     Dim Entries As List(Of MenuEntry)
@@ -21,21 +21,18 @@ Public Class Shite
         AddEntry("Mode 1: Single Run", True)
         AddEntry("Mode 2: Threaded", True)
     End Sub
-    'OPTIONS-----------------
-    'PAUSE-------------------
 
     Public Sub AddEntry(ByVal text As String, ByVal enabled As Boolean)
-        Dim [ME] As New MenuEntry()
-        With [ME]
+        Dim entry As New MenuEntry()
+        With entry
             .Text = text
             .Enabled = enabled
         End With
-        Entries.Add([ME])
+        Entries.Add(entry)
     End Sub
 
     Public Overrides Sub HandleInput()
 
-        'LOOP
         If Input.KeyPressed(Keys.Up) Or Input.KeyPressed(Keys.W) Then
             ' Up steps back and wraps from the first entry to the last.
             MenuSelect -= 1
@@ -51,7 +48,6 @@ Public Class Shite
                 End If
             Loop
         End If
-        'LOOP
         If Input.KeyPressed(Keys.Down) Or Input.KeyPressed(Keys.S) Then
             MenuSelect += 1
             If MenuSelect > Entries.Count - 1 Then
@@ -66,7 +62,6 @@ Public Class Shite
             Loop
         End If
 
-        'JMP
         If Input.KeyPressed(Keys.Enter) Then
             ' The selected index becomes Info.Mode, so the entry order must match modes 0-2. Any
             ' higher index does nothing on Enter. The game screen is added before "GameSelector"

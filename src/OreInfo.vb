@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Plain holder for a name and two values; all start empty or zero.
 ''' </summary>
-Public Class Inxedi
+Public Class OreInfo
     Public Name As String = ""
     Public Value As Single = 0
     Public SValue As Single = 0
