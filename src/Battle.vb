@@ -16,8 +16,8 @@ Public Class Battle
     Dim vel As Vector2
     Dim rot As Single
     Dim oktogo As Boolean
-    Dim inst As Integer
-    Dim fixed As Integer
+    Dim turnRoll As Integer
+    Dim turnTimer As Integer
 
     Dim sters() As Rectangle
 
@@ -25,8 +25,8 @@ Public Class Battle
 
     Dim MS_rot As Single
 
-    Dim fuck As Single
-    Dim damnit As Boolean
+    Dim shieldPulse As Single
+    Dim shieldRising As Boolean
     Public Shared MS_HP As Integer
 
     ''' <summary>
@@ -43,15 +43,15 @@ Public Class Battle
         limit = bullets.Length - 1
         ReDim enemies(GetRandom(2, 5) - 1)
         For i = 0 To enemies.Length - 1
-            enemies(i) = New Dortero_AI With {.location = New Vector2(GetRandom(100, 1180), GetRandom(60, 250)), .HP = GetRandom(10, 21), .rotre = GetRandom(0, 628) / 100}
+            enemies(i) = New Dortero_AI With {.location = New Vector2(GetRandom(100, 1180), GetRandom(60, 250)), .HP = GetRandom(10, 21), .rotation = GetRandom(0, 628) / 100}
         Next
         survivors = enemies.Length
         MS_HP = 50
         pos = New Vector2(640, 620)
         speed = 0.2
-        fixed = 20
-        fuck = 50
-        damnit = True
+        turnTimer = 20
+        shieldPulse = 50
+        shieldRising = True
     End Sub
 
     Public Overrides Sub HandleInput()
@@ -115,17 +115,17 @@ Public Class Battle
             AniTime = 0
             aminate += 1
 
-            If damnit = True Then
-                fuck += 1
+            If shieldRising = True Then
+                shieldPulse += 1
                 ' The value climbs by 1 to exactly 80, then falls by 1 to exactly 20. The equality
                 ' checks only fire because the step divides the range evenly.
-                If fuck = 80 Then
-                    damnit = False
+                If shieldPulse = 80 Then
+                    shieldRising = False
                 End If
             Else
-                fuck -= 1
-                If fuck = 20 Then
-                    damnit = True
+                shieldPulse -= 1
+                If shieldPulse = 20 Then
+                    shieldRising = True
                 End If
 
             End If
@@ -212,12 +212,12 @@ Public Class Battle
 
                 ' When the countdown hits zero, a new duration and turn mode are picked. Mode 0–25
                 ' turns one way, 26–50 the other, and anything higher holds the heading.
-                fixed -= 1
-                If fixed = 0 Then
-                    fixed = GetRandom(15, 40)
-                    inst = GetRandom(0, 100)
+                turnTimer -= 1
+                If turnTimer = 0 Then
+                    turnTimer = GetRandom(15, 40)
+                    turnRoll = GetRandom(0, 100)
                 Else
-                    Select Case inst
+                    Select Case turnRoll
                         Case 0 To 25
                             MS_rot += 0.05
                         Case 26 To 50
@@ -275,8 +275,8 @@ Public Class Battle
             If survivors > 0 Then
                 ' The value swings between 20 and 80, so shiner is 0.2–0.8 opacity and shader adds
                 ' 2–8 to red and green. At 50 the overlay is Color(5, 153, 255) at half opacity.
-                Dim shiner As Single = fuck / 100 * 1
-                Dim shader As Integer = fuck / 10
+                Dim shiner As Single = shieldPulse / 100
+                Dim shader As Integer = shieldPulse / 10
 
                 SpriteBatch.Draw(Textures.SS, New Rectangle(640, 360, 140, 140), New Rectangle(161, 396, 31, 31), New Color(0 + shader, 148 + shader, 255) * shiner, 0, New Vector2(15.5, 15.5), SpriteEffects.None, 0)
             End If
@@ -285,10 +285,10 @@ Public Class Battle
 
         For i = 0 To enemies.Length - 1
             If enemies(i).alive Then
-                SpriteBatch.Draw(Textures.SS, New Rectangle(enemies(i).location.X, enemies(i).location.Y, 25, 19), New Rectangle(444, 14, 25, 19), Color.White, enemies(i).rotre, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
+                SpriteBatch.Draw(Textures.SS, New Rectangle(enemies(i).location.X, enemies(i).location.Y, 25, 19), New Rectangle(444, 14, 25, 19), Color.White, enemies(i).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
                 If enemies(i).hit Then
                     If GetRandom(0, 2) = 1 Then
-                        SpriteBatch.Draw(Textures.SS, New Rectangle(enemies(i).location.X, enemies(i).location.Y, 25, 19), New Rectangle(444, 14, 25, 19), Color.Red, enemies(i).rotre, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
+                        SpriteBatch.Draw(Textures.SS, New Rectangle(enemies(i).location.X, enemies(i).location.Y, 25, 19), New Rectangle(444, 14, 25, 19), Color.Red, enemies(i).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
                     End If
                 End If
 

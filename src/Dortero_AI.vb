@@ -10,15 +10,15 @@ Public Class Dortero_AI
     Public Strength As Integer
     Public goal As Vector2
     Public speed As Single = 0.1
-    Public rotre As Single
+    Public rotation As Single
     Dim range As Integer = 5
     ''' <summary>
     ''' Declares 11 slots, indices 0 to 10; slots are reused through Inuse.
     ''' </summary>
     Public Bullets(10) As Bullet
     Public hit As Integer = 0
-    Dim fixed As Integer = 20
-    Dim inst As Integer = 0
+    Dim turnTimer As Integer = 20
+    Dim turnRoll As Integer = 0
     Public alive As Boolean = True
     ''' <summary>
     ''' Fills Bullets with idle enemy shots (Owner 0: they hit the player).
@@ -30,17 +30,17 @@ Public Class Dortero_AI
     End Sub
     Sub Fight()
         ' Each call counts down; at zero it picks a new duration and a new behaviour roll.
-        fixed -= 1
-        If fixed = 0 Then
-            fixed = Randomz.GetRandom(15, 40)
-            inst = Randomz.GetRandom(0, 100)
+        turnTimer -= 1
+        If turnTimer = 0 Then
+            turnTimer = Randomz.GetRandom(15, 40)
+            turnRoll = Randomz.GetRandom(0, 100)
         Else
             ' 0-25 turns one way, 26-50 the other; any other roll keeps the current heading.
-            Select Case inst
+            Select Case turnRoll
                 Case 0 To 25
-                    rotre += 0.05
+                    rotation += 0.05
                 Case 26 To 50
-                    rotre -= 0.05
+                    rotation -= 0.05
                 Case Else
 
             End Select
@@ -53,7 +53,7 @@ Public Class Dortero_AI
                 If Bullets(i).Inuse = False Then
                     Bullets(i).Inuse = True
                     Bullets(i).loc = location
-                    Bullets(i).rot = rotre
+                    Bullets(i).rot = rotation
                     ' Sin and cos of the heading give a shot speed of 2 per call.
                     Bullets(i).vel.X = Math.Sin(Bullets(i).rot) * 2
                     Bullets(i).vel.Y = Math.Cos(Bullets(i).rot) * 2

@@ -15,7 +15,7 @@ Public Class Galaxy_Map
     Dim EC As Integer
 
     Dim TradeCentre As Point
-    Dim tcsiz3e As Integer
+    Dim tradeCentreSize As Integer
 
     Public Sub New()
         Name = "Galaxy Map"
@@ -23,7 +23,7 @@ Public Class Galaxy_Map
         EC = 5
         ' The trade centre sits just left of the Sun, drawn from its 23x23 sprite cell.
         TradeCentre = New Point(540, 400)
-        tcsiz3e = 23
+        tradeCentreSize = 23
         loc = PCInfo.POS_GM
     End Sub
 
@@ -59,8 +59,8 @@ Public Class Galaxy_Map
             Select Case PCInfo.StarName
                 Case "Sun"
                     ScreenManager.AddScreen(New HyperDrive)
-                    HyperDrive.stors.X = PCInfo.StarNoNe
-                    HyperDrive.stors.Y = 0
+                    HyperDrive.Route.X = PCInfo.StarNoNe
+                    HyperDrive.Route.Y = 0
                     SunSS.scene = True
                     SunSS.freeze = True
 
@@ -73,8 +73,8 @@ Public Class Galaxy_Map
                     ScreenManager.UnloadScreen("Galaxy Map")
                 Case Else
                     ScreenManager.AddScreen(New HyperDrive)
-                    HyperDrive.stors.X = PCInfo.StarNoNe
-                    HyperDrive.stors.Y = goingto
+                    HyperDrive.Route.X = PCInfo.StarNoNe
+                    HyperDrive.Route.Y = goingto
                     StarModule.scene = True
                     StarModule.freeze = True
 
@@ -126,7 +126,7 @@ Public Class Galaxy_Map
 
             ' This runs after each star's test, so the trade centre takes priority over any star.
             ' It sets goingto to -1 because it has no star index.
-            If TradeCentre.X + loc.X < GameSize.X / 2 + EC And TradeCentre.X + loc.X + tcsiz3e > GameSize.X / 2 - EC And TradeCentre.Y + loc.Y < GameSize.Y / 2 + EC And TradeCentre.Y + loc.Y + tcsiz3e > GameSize.Y / 2 - EC Then
+            If TradeCentre.X + loc.X < GameSize.X / 2 + EC And TradeCentre.X + loc.X + tradeCentreSize > GameSize.X / 2 - EC And TradeCentre.Y + loc.Y < GameSize.Y / 2 + EC And TradeCentre.Y + loc.Y + tradeCentreSize > GameSize.Y / 2 - EC Then
                 PCInfo.StarName = "TradeCentre*"
                 goingto = -1
             End If
@@ -155,7 +155,7 @@ Public Class Galaxy_Map
 
         Next
 
-        SpriteBatch.Draw(Textures.SS, New Rectangle((TradeCentre.X) * zoom + loc.X * zoom, (TradeCentre.Y) * zoom + loc.Y * zoom, tcsiz3e * zoom, tcsiz3e * zoom), New Rectangle(193, 396, 23, 23), Color.White)
+        SpriteBatch.Draw(Textures.SS, New Rectangle((TradeCentre.X) * zoom + loc.X * zoom, (TradeCentre.Y) * zoom + loc.Y * zoom, tradeCentreSize * zoom, tradeCentreSize * zoom), New Rectangle(193, 396, 23, 23), Color.White)
 
         ' The 14x14 crosshair marks the screen centre used by the hit test.
         SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2 - 7, GameSize.Y / 2 - 7, 14, 14), New Rectangle(57, 1, 14, 14), Color.Red)

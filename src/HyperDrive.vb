@@ -15,7 +15,7 @@ Public Class HyperDrive
     ''' X is the source star and Y the destination, both indices into Stars.Locations. Shared, so
     ''' they are set before the screen exists. Equal indices arrive at once.
     ''' </summary>
-    Public Shared stors As Point
+    Public Shared Route As Point
     Private offset As Integer
     Private sped As Integer
     Private sters As Rectangle()
@@ -37,12 +37,12 @@ Public Class HyperDrive
                     ScreenManager.UnloadScreen("HyperDrive")
             End Select
             ' Records the destination as current only after the next screen is queued.
-            PCInfo.StarNoNe = stors.Y
+            PCInfo.StarNoNe = Route.Y
         End If
     End Sub
 
     Public Overrides Sub Update()
-        If stors.X = stors.Y Then
+        If Route.X = Route.Y Then
             Select Case PCInfo.StarName
                 Case "Sun"
                     ScreenManager.AddScreen(New SunSS)
@@ -51,7 +51,7 @@ Public Class HyperDrive
                     ScreenManager.AddScreen(New StarModule)
                     ScreenManager.UnloadScreen("HyperDrive")
             End Select
-            PCInfo.StarNoNe = stors.Y
+            PCInfo.StarNoNe = Route.Y
         End If
 
         AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
@@ -92,7 +92,7 @@ Public Class HyperDrive
                                 ScreenManager.AddScreen(New StarModule)
                                 ScreenManager.UnloadScreen("HyperDrive")
                         End Select
-                        PCInfo.StarNoNe = stors.Y
+                        PCInfo.StarNoNe = Route.Y
                     End If
                 End If
             End If
@@ -115,8 +115,8 @@ Public Class HyperDrive
         Next
         ' GameSize.Y/2 - 155 centres the 310 px star vertically. The ship below is a 2x-scaled
         ' 22x18 frame centred on screen.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + (500), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(129, (333), (62), (62)), Stars.Locations(stors.X).colour)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + (8200), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(129, (333), (62), (62)), Stars.Locations(stors.Y).colour)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + (500), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(129, (333), (62), (62)), Stars.Locations(Route.X).colour)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + (8200), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(129, (333), (62), (62)), Stars.Locations(Route.Y).colour)
         ' Alpha 0 under XNA's premultiplied AlphaBlend adds the glow instead of covering the star.
         Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((offset + (8200)), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(192, (333), (62), (62)), New Color(brightness.X, brightness.X, brightness.X, 0))
         Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((Globals.GameSize.X / 2) - 22, ((Globals.GameSize.Y / 2) - 18), 44, 36), New Rectangle(197, 313, 22, 18), Color.White)

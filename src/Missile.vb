@@ -3,8 +3,8 @@ Public Class Missile
     Public loc As Point
     Public goin As Boolean
     Public rocks() As Rocks
-    Public currel As Integer
-    Public dooe As Boolean
+    Public hitBody As Integer
+    Public ready As Boolean
     Public dir As Point
     Public rot As Single
     ''' <summary>

@@ -1,11 +1,10 @@
 Public Class Name
     ''' <summary>
-    ''' Returns nmaes words from a generator seeded with PCInfo.Seed + seed, so the same pair always
+    ''' Returns wordCount words from a generator seeded with PCInfo.Seed + seed, so the same pair always
     ''' gives the same text. Every word is followed by a space, so the result ends with one.
     ''' </summary>
-    Public Shared Function Create(ByVal seed As Integer, ByVal nmaes As Integer)
+    Public Shared Function Create(ByVal seed As Integer, ByVal wordCount As Integer)
         Dim conso As String
-        Dim Vowels As String
         Dim Length As Integer
         Dim rnd As New Random(PCInfo.Seed + seed)
         ' Chosen once, so all words share one length: the inclusive loop gives Length + 1 letters,
@@ -17,7 +16,7 @@ Public Class Name
         conso = "bcdfghjklmnpqrstvwxyz"
         cons = True
         name = ""
-        For sene = 0 To nmaes - 1
+        For word = 0 To wordCount - 1
             For r = 0 To Length
                 If r = 0 Then
                     If rnd.Next(0, 100) > 50 Then

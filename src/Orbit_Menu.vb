@@ -41,9 +41,9 @@ Public Class Orbit_Menu
         AddEntry("Info", True)
         AddEntry("Land", True)
         AddEntry("Leave Orbit", True)
-        Sattmy("Back", True)
-        Sattmy("Land", True)
-        Sattmy("Info", True)
+        AddSattMenu("Back", True)
+        AddSattMenu("Land", True)
+        AddSattMenu("Info", True)
         ' The box Draw puts behind the list starts at y 270, where the first entry goes.
         MenuPos = New Vector2(570, 250)
         loadsatts()
@@ -75,7 +75,7 @@ Public Class Orbit_Menu
         End With
         Sattelites.Add(c)
     End Sub
-    Public Sub Sattmy(ByVal text As String, ByVal enabled As Boolean)
+    Public Sub AddSattMenu(ByVal text As String, ByVal enabled As Boolean)
         Dim c As New MenuEntry
         With c
             .Text = text
@@ -134,12 +134,8 @@ Public Class Orbit_Menu
     End Sub
 
     Public Overrides Sub HandleInput()
-        Dim y As Integer
-        Dim j As Integer
-
-        Dim i As String
+        Dim selectedName As String
         Dim t As Integer
-        Dim m As String
         Dim parstar As Integer
         Dim parcb As Integer
 
@@ -277,17 +273,17 @@ Public Class Orbit_Menu
                     ' The selection is resolved by name: the first body whose Name equals the
                     ' entry text wins, so duplicate names always resolve to the lowest index. With
                     ' no match, the view stays on the list.
-                    i = Sattelites(MenuSelect).Text
+                    selectedName = Sattelites(MenuSelect).Text
 
                     Select Case PCInfo.StarName
                         Case "Sun"
                             For t = 0 To DataBase.CB_SunSS.Length - 1
-                                If i = DataBase.CB_SunSS(t).Name Then
+                                If selectedName = DataBase.CB_SunSS(t).Name Then
                                     ' Orbit.Body and PCInfo.Body are kept equal and change
                                     ' together.
                                     Orbit.Body = t
                                     PCInfo.Body = t
-                                    naame = i
+                                    naame = selectedName
                                     PCInfo.BodyName = naame
                                     which = 2
                                     MenuSelect = 0
@@ -296,10 +292,10 @@ Public Class Orbit_Menu
                             Next
                         Case Else
                             For t = 0 To DataBase.CB_StarModule.Length - 1
-                                If i = DataBase.CB_StarModule(t).Name Then
+                                If selectedName = DataBase.CB_StarModule(t).Name Then
                                     Orbit.Body = t
                                     PCInfo.Body = t
-                                    naame = i
+                                    naame = selectedName
                                     PCInfo.BodyName = naame
                                     which = 2
                                     MenuSelect = 0
@@ -334,8 +330,6 @@ Public Class Orbit_Menu
                 If Input.KeyPressed(Keys.Enter) Then
                     Select Case MenuSelect
                         Case 0
-                            m = naame
-                            y = 0
                             Select Case PCInfo.StarName
                                 Case "Sun"
                                     ' The parent is read from the current satellite's parint
@@ -399,10 +393,8 @@ Public Class Orbit_Menu
 
     Public Overrides Sub Draw()
 
-        Dim alph As Integer
+        Dim entryY As Integer
         Dim z As Integer
-        Dim y As Integer
-        Dim p As String
 
         With Globals.SpriteBatch
             .Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, SamplerState.PointClamp, DepthStencilState.Default, RasterizerState.CullNone)
@@ -411,7 +403,7 @@ Public Class Orbit_Menu
 
             ' Lists start 20 px below MenuPos.Y at x 0. Main entries are 30 px apart, and both
             ' satellite views are 20 px apart.
-            alph = MenuPos.Y + 20
+            entryY = MenuPos.Y + 20
 
             Select Case which
                 Case 0
@@ -419,44 +411,44 @@ Public Class Orbit_Menu
                         ' The selected entry is drawn gold even when disabled. Other entries are
                         ' white when enabled and gray otherwise.
                         If z = MenuSelect Then
-                            .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(0, alph), Color.Gold)
+                            .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(0, entryY), Color.Gold)
                         Else
                             If Entries(z).Enabled Then
-                                .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(0, alph), Color.White)
+                                .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(0, entryY), Color.White)
                             Else
-                                .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(0, alph), Color.Gray)
+                                .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(0, entryY), Color.Gray)
                             End If
                         End If
 
-                        alph += 30
+                        entryY += 30
                     Next
                 Case 1
                     For z = 0 To Sattelites.Count - 1
                         If z = MenuSelect Then
-                            .DrawString(Fonts.OCRAEXT, Sattelites(z).Text, New Vector2(0, alph), Color.Gold)
+                            .DrawString(Fonts.OCRAEXT, Sattelites(z).Text, New Vector2(0, entryY), Color.Gold)
                         Else
                             If Sattelites(z).Enabled Then
-                                .DrawString(Fonts.OCRAEXT, Sattelites(z).Text, New Vector2(0, alph), Color.White)
+                                .DrawString(Fonts.OCRAEXT, Sattelites(z).Text, New Vector2(0, entryY), Color.White)
                             Else
-                                .DrawString(Fonts.OCRAEXT, Sattelites(z).Text, New Vector2(0, alph), Color.Gray)
+                                .DrawString(Fonts.OCRAEXT, Sattelites(z).Text, New Vector2(0, entryY), Color.Gray)
                             End If
                         End If
 
-                        alph += 20
+                        entryY += 20
                     Next
                 Case 2
                     For z = 0 To SattMenu.Count - 1
                         If z = MenuSelect Then
-                            .DrawString(Fonts.OCRAEXT, SattMenu(z).Text, New Vector2(0, alph), Color.Gold)
+                            .DrawString(Fonts.OCRAEXT, SattMenu(z).Text, New Vector2(0, entryY), Color.Gold)
                         Else
                             If SattMenu(z).Enabled Then
-                                .DrawString(Fonts.OCRAEXT, SattMenu(z).Text, New Vector2(0, alph), Color.White)
+                                .DrawString(Fonts.OCRAEXT, SattMenu(z).Text, New Vector2(0, entryY), Color.White)
                             Else
-                                .DrawString(Fonts.OCRAEXT, SattMenu(z).Text, New Vector2(0, alph), Color.Gray)
+                                .DrawString(Fonts.OCRAEXT, SattMenu(z).Text, New Vector2(0, entryY), Color.Gray)
                             End If
                         End If
 
-                        alph += 20
+                        entryY += 20
                     Next
 
             End Select

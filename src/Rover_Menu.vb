@@ -118,7 +118,7 @@ Public Class Rover_Menu
 
     Public Overrides Sub Draw()
 
-        Dim alph As Integer
+        Dim entryY As Integer
         Dim z As Integer
 
         Dim p As String
@@ -127,22 +127,22 @@ Public Class Rover_Menu
             .Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, SamplerState.PointClamp, DepthStencilState.Default, RasterizerState.CullNone)
 
             .Draw(Textures.Null, New Rectangle(GameSize.X / 2 - 140, 195, 280, 125), Color.Black * 0.6F)
-            alph = MenuPos.Y + 120
+            entryY = MenuPos.Y + 120
             For z = 0 To Entries.Count - 1
                 If z = MenuSelect Then
                     ' Entries are centred as x = GameSize.X / 2 - text width / 2. A 1280-wide
                     ' screen and 200 px of text give x = 540.
-                    .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2((GameSize.X / 2) - (Fonts.OCRAEXT.MeasureString(Entries(z).Text).X / 2), alph), Color.Gold)
+                    .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2((GameSize.X / 2) - (Fonts.OCRAEXT.MeasureString(Entries(z).Text).X / 2), entryY), Color.Gold)
                 Else
                     If Entries(z).Enabled Then
 
-                        .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(GameSize.X / 2 - (Fonts.OCRAEXT.MeasureString(Entries(z).Text).X / 2), alph), Color.White)
+                        .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(GameSize.X / 2 - (Fonts.OCRAEXT.MeasureString(Entries(z).Text).X / 2), entryY), Color.White)
                     Else
-                        .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(GameSize.X / 2 - (Fonts.OCRAEXT.MeasureString(Entries(z).Text).X / 2), alph), Color.Gray)
+                        .DrawString(Fonts.OCRAEXT, Entries(z).Text, New Vector2(GameSize.X / 2 - (Fonts.OCRAEXT.MeasureString(Entries(z).Text).X / 2), entryY), Color.Gray)
                     End If
                 End If
 
-                alph += 30
+                entryY += 30
             Next
 
 

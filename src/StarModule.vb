@@ -66,7 +66,7 @@ Public Class StarModule : Inherits BaseScreen
         sters = NewSters(300)
         ReDim missilea(9)
         For i As Integer = 0 To missilea.Length - 1
-            missilea(i) = New Missile With {.dooe = True, .rocks = New Rocks(19) {}}
+            missilea(i) = New Missile With {.ready = True, .rocks = New Rocks(19) {}}
             missilea(i).init()
         Next
         brightness = New Point(220, 0)
@@ -78,7 +78,7 @@ Public Class StarModule : Inherits BaseScreen
             ReDim Alerens(If(Stars.Locations(PCInfo.StarNo).Aliens, Randomz.GetRandom(2, 6), 0) - 1)
             For i As Integer = 0 To Alerens.Length - 1
                 Dim r As Double = Randomz.GetRandom(4000, 25000), a As Double = Randomz.GetRandom(0, 628) / 100
-                Alerens(i) = New Dortero_AI With {.location = New Vector2(CSng(640 + r * Math.Cos(a)), CSng(360 + r * Math.Sin(a))), .rotre = CSng(a)}
+                Alerens(i) = New Dortero_AI With {.location = New Vector2(CSng(640 + r * Math.Cos(a)), CSng(360 + r * Math.Sin(a))), .rotation = CSng(a)}
             Next
         End If
     End Sub
@@ -165,7 +165,7 @@ Public Class StarModule : Inherits BaseScreen
             ' Y fires an idle missile from the ship along the heading Draw gives it.
             If Input.KeyPressed(Keys.Y) And PlayerShit.Missile > 0 Then
                 For Each m In missilea
-                    If Not m.goin And m.dooe Then
+                    If Not m.goin And m.ready Then
                         m.rot = CSng(Math.Atan2(hvel, vvel))
                         m.loc = New Point(CInt(GameSize.X / 2), CInt(GameSize.Y / 2))
                         m.dir = New Point(CInt(12 * Math.Sin(m.rot)), CInt(-12 * Math.Cos(m.rot)))
@@ -261,8 +261,8 @@ Public Class StarModule : Inherits BaseScreen
                         Dim b As SolarBody = DataBase.CB_StarModule(n)
                         If b.Drawable And Math.Abs(m.loc.X - b.Drawpt.X) < b.DrawSz.X / 2 And Math.Abs(m.loc.Y - b.Drawpt.Y) < b.DrawSz.Y / 2 Then
                             m.goin = False
-                            m.dooe = False
-                            m.currel = n
+                            m.ready = False
+                            m.hitBody = n
                             For Each r In m.rocks
                                 r.loc = New Point(m.loc.X - b.Drawpt.X, m.loc.Y - b.Drawpt.Y)
                                 r.vel = New Vector2(Randomz.GetRandom(-3, 4), Randomz.GetRandom(-3, 4))
@@ -273,11 +273,11 @@ Public Class StarModule : Inherits BaseScreen
                         End If
                     Next
                     If m.loc.X < 0 Or m.loc.X > GameSize.X Or m.loc.Y < 0 Or m.loc.Y > GameSize.Y Then m.goin = False
-                ElseIf Not m.dooe Then
+                ElseIf Not m.ready Then
                     For Each r In m.rocks
                         r.AI()
                     Next
-                    m.dooe = m.rocks.All(Function(r) r.size.X <= 0 And r.size.Y <= 0)
+                    m.ready = m.rocks.All(Function(r) r.size.X <= 0 And r.size.Y <= 0)
                 End If
             Next
 
@@ -473,15 +473,15 @@ Public Class StarModule : Inherits BaseScreen
             If missilea(yx).goin Then
                 SpriteBatch.Draw(Textures.SS, New Rectangle(missilea(yx).loc.X, missilea(yx).loc.Y, 6, 12), New Rectangle(133, 92, 6, 12), Color.White, missilea(yx).rot, New Vector2(3, 6), SpriteEffects.None, 0)
             End If
-            ' Rocks are drawn whenever dooe is False, whether or not the missile itself is still
+            ' Rocks are drawn whenever ready is False, whether or not the missile itself is still
             ' flying.
             For xx = 0 To missilea(yx).rocks.Length - 1
-                If Not missilea(yx).dooe Then
-                    ' Debris is placed relative to the body at index currel, so currel must be a
+                If Not missilea(yx).ready Then
+                    ' Debris is placed relative to the body at index hitBody, so hitBody must be a
                     ' valid index even when the missile is not flying. Sin(size.X + loc.X) gives
                     ' each rock a fixed angle between -1 and 1 rad that stays the same from frame
                     ' to frame.
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(DataBase.CB_StarModule(missilea(yx).currel).Drawpt.X + missilea(yx).rocks(xx).loc.X, DataBase.CB_StarModule(missilea(yx).currel).Drawpt.Y + missilea(yx).rocks(xx).loc.Y, missilea(yx).rocks(xx).size.X, missilea(yx).rocks(xx).size.Y), New Rectangle(3, 8, 21, 18), New Color(107, 93, 84), Math.Sin(missilea(yx).rocks(xx).size.X + missilea(yx).rocks(xx).loc.X), New Vector2(10.5, 9), SpriteEffects.None, 0)
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(DataBase.CB_StarModule(missilea(yx).hitBody).Drawpt.X + missilea(yx).rocks(xx).loc.X, DataBase.CB_StarModule(missilea(yx).hitBody).Drawpt.Y + missilea(yx).rocks(xx).loc.Y, missilea(yx).rocks(xx).size.X, missilea(yx).rocks(xx).size.Y), New Rectangle(3, 8, 21, 18), New Color(107, 93, 84), Math.Sin(missilea(yx).rocks(xx).size.X + missilea(yx).rocks(xx).loc.X), New Vector2(10.5, 9), SpriteEffects.None, 0)
                 End If
             Next xx
         Next yx
@@ -491,11 +491,11 @@ Public Class StarModule : Inherits BaseScreen
                 ' Aliens are culled to the 1280x720 screen. Their location is the sprite center,
                 ' so the left margin of -25 and top margin of -19 are half the drawn 50x38 size.
                 If Alerens(yx).location.X + offset.X < 1280 And Alerens(yx).location.X + offset.X > -25 And Alerens(yx).location.Y + offset.Y < 720 And Alerens(yx).location.Y + offset.Y > -19 Then
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(Alerens(yx).location.X + offset.X, Alerens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.White, Alerens(yx).rotre, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(Alerens(yx).location.X + offset.X, Alerens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.White, Alerens(yx).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
                     ' The red copy is drawn only on frames where the roll returns 1, so a hit ship
                     ' flickers.
                     If Alerens(yx).hit And Randomz.GetRandom(0, 2) = 1 Then
-                        SpriteBatch.Draw(Textures.SS, New Rectangle(Alerens(yx).location.X + offset.X, Alerens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.Red, Alerens(yx).rotre, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
+                        SpriteBatch.Draw(Textures.SS, New Rectangle(Alerens(yx).location.X + offset.X, Alerens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.Red, Alerens(yx).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
                     End If
                 End If
             Next

@@ -48,7 +48,7 @@ Public Class SunSS
         sters = NewSters(300)
         ReDim missilea(9)
         For i As Integer = 0 To missilea.Length - 1
-            missilea(i) = New Missile With {.dooe = True, .rocks = New Rocks(19) {}}
+            missilea(i) = New Missile With {.ready = True, .rocks = New Rocks(19) {}}
             missilea(i).init()
         Next
         brightness = New Point(220, 0)
@@ -122,7 +122,7 @@ Public Class SunSS
             ' Y fires an idle missile from the ship along its heading, the facing Draw gives it.
             If Input.KeyPressed(Keys.Y) And PlayerShit.Missile > 0 Then
                 For Each m In missilea
-                    If Not m.goin And m.dooe Then
+                    If Not m.goin And m.ready Then
                         m.rot = CSng(Math.Atan2(hvel, vvel))
                         m.loc = New Point(CInt(Globals.GameSize.X / 2), CInt(Globals.GameSize.Y / 2))
                         m.dir = New Point(CInt(12 * Math.Sin(m.rot)), CInt(-12 * Math.Cos(m.rot)))
@@ -208,8 +208,8 @@ Public Class SunSS
                         Dim b As SolarBody = DataBase.CB_SunSS(n)
                         If b.Drawable And Math.Abs(m.loc.X - b.Drawpt.X) < b.DrawSz.X / 2 And Math.Abs(m.loc.Y - b.Drawpt.Y) < b.DrawSz.Y / 2 Then
                             m.goin = False
-                            m.dooe = False
-                            m.currel = n
+                            m.ready = False
+                            m.hitBody = n
                             For Each r In m.rocks
                                 r.loc = New Point(m.loc.X - b.Drawpt.X, m.loc.Y - b.Drawpt.Y)
                                 r.vel = New Vector2(Randomz.GetRandom(-3, 4), Randomz.GetRandom(-3, 4))
@@ -220,11 +220,11 @@ Public Class SunSS
                         End If
                     Next
                     If m.loc.X < 0 Or m.loc.X > Globals.GameSize.X Or m.loc.Y < 0 Or m.loc.Y > Globals.GameSize.Y Then m.goin = False
-                ElseIf Not m.dooe Then
+                ElseIf Not m.ready Then
                     For Each r In m.rocks
                         r.AI()
                     Next
-                    m.dooe = m.rocks.All(Function(r) r.size.X <= 0 And r.size.Y <= 0)
+                    m.ready = m.rocks.All(Function(r) r.size.X <= 0 And r.size.Y <= 0)
                 End If
             Next
         End If
@@ -365,12 +365,12 @@ Public Class SunSS
 
             End If
 
-            ' Rock positions are relative to the body at currel, so the debris follows that body.
+            ' Rock positions are relative to the body at hitBody, so the debris follows that body.
             For r As Integer = 0 To missilea(i).rocks.Length - 1
-                If missilea(i).dooe = False Then
+                If missilea(i).ready = False Then
                     ' The rotation is taken from each rock's own size and position. It stays
                     ' within -1..1 radians and does not change while those values stay the same.
-                    Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(DataBase.CB_SunSS(missilea(i).currel).Drawpt.X + missilea(i).rocks(r).loc.X, DataBase.CB_SunSS(missilea(i).currel).Drawpt.Y + missilea(i).rocks(r).loc.Y, CInt(missilea(i).rocks(r).size.X), CInt(missilea(i).rocks(r).size.Y)), New Rectangle(3, 8, 21, 18), New Color(107, 93, 84), CSng(Math.Sin(missilea(i).rocks(r).size.X + missilea(i).rocks(r).loc.X)), New Vector2(10.5F, 9), SpriteEffects.None, 0)
+                    Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(DataBase.CB_SunSS(missilea(i).hitBody).Drawpt.X + missilea(i).rocks(r).loc.X, DataBase.CB_SunSS(missilea(i).hitBody).Drawpt.Y + missilea(i).rocks(r).loc.Y, CInt(missilea(i).rocks(r).size.X), CInt(missilea(i).rocks(r).size.Y)), New Rectangle(3, 8, 21, 18), New Color(107, 93, 84), CSng(Math.Sin(missilea(i).rocks(r).size.X + missilea(i).rocks(r).loc.X)), New Vector2(10.5F, 9), SpriteEffects.None, 0)
                 End If
             Next
         Next

@@ -81,7 +81,7 @@ Public Class HomeSystemTests
         Assert.Equal("Alpha Centauri A", PCInfo.StarName)
         Press(Keys.Enter)
         Assert.Equal({"HyperDrive"}, Names())
-        Assert.Equal(New Point(0, 1), HyperDrive.stors)
+        Assert.Equal(New Point(0, 1), HyperDrive.Route)
         ' Coming back from star 1, Enter on the Sun flies the whole way to SunSS.
         PCInfo.StarNoNe = 1
         PCInfo.POS_GM = Point.Zero
@@ -177,12 +177,12 @@ Public Class HomeSystemTests
         Assert.Equal(0, PlayerShit.Missile)
         Dim m As Missile = CType(Field(s, "missilea"), Missile())(0)
         Assert.False(m.goin)
-        Assert.False(m.dooe)
-        Assert.Equal(3, m.currel)
+        Assert.False(m.ready)
+        Assert.Equal(3, m.hitBody)
         Press(Keys.Y)
         Assert.Equal(0, PlayerShit.Missile)
         Assert.False(CType(Field(s, "missilea"), Missile())(1).goin)
         Frames(200)
-        Assert.True(m.dooe)
+        Assert.True(m.ready)
     End Sub
 End Class
