@@ -183,7 +183,7 @@ Public Class Ascend
                     Else
                         ' The photo goes down first so the frame from SS drawn next sits on top of
                         ' it.
-                        Globals.SpriteBatch.Draw(DataBase.Photigropho(PCInfo.Body), New Rectangle(pos.X, pos.Y, defaultsize * expo, defaultsize * expo), Color.White)
+                        Globals.SpriteBatch.Draw(DataBase.BodyPictures(PCInfo.Body), New Rectangle(pos.X, pos.Y, defaultsize * expo, defaultsize * expo), Color.White)
                         Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos.X, pos.Y, defaultsize * expo, defaultsize * expo), New Rectangle(129, 396, 31, 31), Color.White)
                     End If
                 Else

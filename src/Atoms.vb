@@ -23,7 +23,7 @@ Partial Public Class Atoms
     ''' <summary>
     ''' Milliseconds between simulation steps in Update.
     ''' </summary>
-    Dim goat As Integer = 60
+    Dim stepInterval As Integer = 60
     Dim paused As Boolean = False
     Public Sub New()
         Name = "Atoms"
@@ -125,11 +125,11 @@ Partial Public Class Atoms
         ' KeyDown repeats every frame while the key is held. Comma lengthens the interval up to
         ' 1000 ms, and period shortens it down to 45 ms.
         If Input.KeyDown(Keys.OemComma) Then
-            goat += 1
-            If goat > 1000 Then goat = 1000
+            stepInterval += 1
+            If stepInterval > 1000 Then stepInterval = 1000
         End If
         If Input.KeyDown(Keys.OemPeriod) Then
-            If goat > 45 Then goat -= 1
+            If stepInterval > 45 Then stepInterval -= 1
         End If
         If Input.KeyPressed(Keys.T) Then
             Vsync.Switch()
@@ -139,9 +139,9 @@ Partial Public Class Atoms
         ' Mode 2 is excluded because the threads already step the bodies.
         If Not paused And Not Info.Mode = 2 Then
             AniTime += GameTime.ElapsedGameTime.TotalMilliseconds
-            ' With goat at 60, a step runs once more than 60 ms have built up. There is at most
+            ' With stepInterval at 60, a step runs once more than 60 ms have built up. There is at most
             ' one step per frame, and any surplus time is discarded.
-            If AniTime > goat Then
+            If AniTime > stepInterval Then
                 AniTime = 0
                 For i = 0 To Bodies.Length - 1
                     If Bodies(i).Dead = False Then

@@ -6,7 +6,7 @@ Partial Public Class Atoms
     ''' </summary>
     Public Shared Sub Regen(ByVal i As Integer)
         Dim b As New Pluxars
-        b.qq = i
+        b.Index = i
         b.Size = GetRandom(1, 10)
         b.LouX = GetRandom(11, 1270)
         b.Louy = GetRandom(1, 700)

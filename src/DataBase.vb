@@ -15,7 +15,7 @@ Public Class DataBase
 
     Public Shared CB_StarModule(6000) As SolarBody
 
-    Public Shared Photigropho(100) As Texture2D
+    Public Shared BodyPictures(100) As Texture2D
 
     ''' <summary>
     ''' OresINDEX has 22 slots. ORESLOAD names only 0-20, so slot 21 gets a Value and SValue but no
@@ -376,7 +376,7 @@ Public Class DataBase
     ''' Fills CB_StarModule with the system of Stars.Locations(star): 0 the star, whose satts counts
     ''' the bodies 1 to satts (moons after their parent), then the asteroid belt, drawn as rocks.
     ''' Handmade stars get their named bodies; the others are generated from the seed and the star's
-    ''' index, so a star is the same on every visit. Photigropho gets the pictures of bodies 1 to 100.
+    ''' index, so a star is the same on every visit. BodyPictures gets the pictures of bodies 1 to 100.
     ''' Returns the last index filled.
     ''' </summary>
     Public Shared Function LOAD_StarModule(ByVal star As Integer) As Integer
@@ -448,13 +448,13 @@ Public Class DataBase
             Next
         End If
         ' A 31x31 round picture of each body from its ground bands (and water).
-        For i = 1 To Math.Min(n, Photigropho.Length - 1)
+        For i = 1 To Math.Min(n, BodyPictures.Length - 1)
             Dim px(31 * 31 - 1) As Color
             For p = 0 To px.Length - 1
                 If (p Mod 31 - 15) ^ 2 + (p \ 31 - 15) ^ 2 <= 225 Then px(p) = CB_StarModule(i).Colous(If(CB_StarModule(i).hasocean And rnd.Next(0, 3) = 0, 1, 3 + (p \ 124 + rnd.Next(0, 2)) Mod 8))
             Next
-            Photigropho(i) = New Texture2D(Globals.SpriteBatch.GraphicsDevice, 31, 31)
-            Photigropho(i).SetData(px)
+            BodyPictures(i) = New Texture2D(Globals.SpriteBatch.GraphicsDevice, 31, 31)
+            BodyPictures(i).SetData(px)
         Next
         SolarBody.Advance(CB_StarModule, last)
         Return last

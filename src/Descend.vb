@@ -225,7 +225,7 @@ Public Class Descend
                     Else
                         ' The photo must be drawn before the sheet overlay at (129, 396), or the
                         ' overlay would be hidden beneath it.
-                        SpriteBatch.Draw(DataBase.Photigropho(PCInfo.Body), New Rectangle(pos.X, pos.Y, (defaultsize * expo), (defaultsize * expo)), Color.White)
+                        SpriteBatch.Draw(DataBase.BodyPictures(PCInfo.Body), New Rectangle(pos.X, pos.Y, (defaultsize * expo), (defaultsize * expo)), Color.White)
                         SpriteBatch.Draw(Textures.SS, New Rectangle(pos.X, pos.Y, (defaultsize * expo), (defaultsize * expo)), New Rectangle(129, 396, 31, 31), Color.White)
 
                     End If

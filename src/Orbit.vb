@@ -208,7 +208,7 @@ Public Class Orbit : Inherits BaseScreen
                             ' No source rectangle is given, so the whole generated texture is
                             ' stretched to 200x200 whatever its size. The untinted overlay
                             ' then goes on top.
-                            Globals.SpriteBatch.Draw(DataBase.Photigropho(Body), New Rectangle(pos.X, pos.Y, 200, 200), Color.White)
+                            Globals.SpriteBatch.Draw(DataBase.BodyPictures(Body), New Rectangle(pos.X, pos.Y, 200, 200), Color.White)
                             Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos.X, pos.Y, 200, 200), New Rectangle(129, 396, 31, 31), Color.White)
                         End If
                     End If

@@ -9,26 +9,22 @@ Public Class Pluxars
     Public VVEL As Single = 1
     Public HVEL As Single = 1
     Public Colour As Color
-    Public qq As Integer
+    Public Index As Integer
     Public Dead As Boolean = False
     Public killing As Boolean = True
     Sub Logik()
         Dim FX, FY As Double
-        'PLUXAR EMPIRE------------------------------------------------------------------
-
-        Dim Mass, Gravitational As Double
-        Dim currentmember As Int32
-        'DEATH
+        Dim Gravitational As Double
+        Dim distance As Int32
         For i = 0 To Atoms.Bodies.Length - 1
-            ' Skips index qq and any dead body. Dead is rechecked on every pass, so a body that
+            ' Skips its own Index and any dead body. Dead is rechecked on every pass, so a body that
             ' dies mid-loop stops pulling and merging for the rest of it.
-            If qq <> i And Dead = False And Atoms.Bodies(i).Dead = False Then
+            If Index <> i And Dead = False And Atoms.Bodies(i).Dead = False Then
 
-                Mass = Atoms.Bodies(i).Size ^ 2
                 'DETERMINE DISTANCE
-                currentmember = Math.Sqrt((Atoms.Bodies(i).LouX - LouX) ^ 2 + (Atoms.Bodies(i).Louy - Louy) ^ 2)
+                distance = Math.Sqrt((Atoms.Bodies(i).LouX - LouX) ^ 2 + (Atoms.Bodies(i).Louy - Louy) ^ 2)
                 'DESTRUCTION MATRIX
-                If currentmember < Size / 3 And killing = True And LouX > 10 Then
+                If distance < Size / 3 And killing = True And LouX > 10 Then
 
                     ' The smaller body dies and the survivor gains the square root of its size, so
                     ' a loser of size 16 adds 4. On equal sizes the other body dies. No merging
@@ -53,23 +49,23 @@ Public Class Pluxars
                         If Size < 210 Then Size = 200 Else Size = 212
                     End If
                 End If
-                Dim k, l As Double
+                Dim dx, dy As Double
                 'DEFINE VARIABLES AND VECTOR
-                k = Math.Abs(Atoms.Bodies(i).LouX - LouX)
-                l = Math.Abs(Atoms.Bodies(i).Louy - Louy)
-                ' currentmember is an Int32, so a distance under 0.5 rounds to 0 and this gives
+                dx = Math.Abs(Atoms.Bodies(i).LouX - LouX)
+                dy = Math.Abs(Atoms.Bodies(i).Louy - Louy)
+                ' distance is an Int32, so a distance under 0.5 rounds to 0 and this gives
                 ' Infinity or NaN, which the velocity checks below absorb. Sizes 10 and 20 at
                 ' distance 100 give 6.674*200/1000, about 1.33.
-                Gravitational = 6.674 * (Atoms.Bodies(i).Size * Size) / currentmember ^ 1.5
+                Gravitational = 6.674 * (Atoms.Bodies(i).Size * Size) / distance ^ 1.5
                 ' The force is split so FX + FY equals Gravitational, the larger part along the
-                ' longer side: k=2, l=8 gives FX=0.125G and FY=0.875G, and k equal to l gives
+                ' longer side: dx=2, dy=8 gives FX=0.125G and FY=0.875G, and dx equal to dy gives
                 ' half each.
-                If k / l < 1 Then
+                If dx / dy < 1 Then
                     'V = A +  B - VECTOR DIMENSIONS
-                    FX = (Gravitational * k / l) / 2
+                    FX = (Gravitational * dx / dy) / 2
                     FY = Gravitational - FX
                 Else
-                    FY = (Gravitational / (k / l)) / 2
+                    FY = (Gravitational / (dx / dy)) / 2
                     FX = Gravitational - FY
                 End If
                 'FORCE DIRECTION INTO X AND Y VECTOR

@@ -11,7 +11,7 @@ Public Class ProximaCentauriSS
     Public Shared offset, offsetRAW As Point
     Dim paused As Boolean
     Dim mt As Integer
-    Dim letstop As Boolean
+    Dim autoCling As Boolean
     Public Shared freeze As Boolean
     Dim blazin As Boolean
     Dim dir As Integer
@@ -139,10 +139,10 @@ Public Class ProximaCentauriSS
             End If
 
             If Input.KeyPressed(Keys.Tab) Then
-                If letstop Then
-                    letstop = False
+                If autoCling Then
+                    autoCling = False
                 Else
-                    letstop = True
+                    autoCling = True
                 End If
             End If
 
@@ -241,7 +241,7 @@ Public Class ProximaCentauriSS
                         Prompt = 2
                         ' With Auto Cling on, flying over a body stops the ship by pausing the
                         ' logic tick.
-                        If letstop Then paused = True
+                        If autoCling Then paused = True
                         CelestialBodyMenu.type = DataBase.CB_ProximaCentauriSS(n).Type
 
                         PCInfo.Body = n
@@ -260,7 +260,7 @@ Public Class ProximaCentauriSS
                         PCInfo.BodyName = DataBase.CB_ProximaCentauriSS(n).Name
 
                         Prompt = 1
-                        If letstop Then paused = True
+                        If autoCling Then paused = True
                         CelestialBodyMenu.type = DataBase.CB_ProximaCentauriSS(n).Type
 
 
@@ -300,9 +300,9 @@ Public Class ProximaCentauriSS
 
         ' From brightness 220 to 255, this alpha runs from about 130 to about 256, so the glow
         ' strengthens as the star brightens.
-        Dim wave As Integer = CInt(brightness.X ^ 1.2 - 517)
+        Dim glowAlpha As Integer = CInt(brightness.X ^ 1.2 - 517)
        
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((640 + offset.X) - (25 * scale), (360 + offset.Y) - (25 * scale), 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, wave))
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((640 + offset.X) - (25 * scale), (360 + offset.Y) - (25 * scale), 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, glowAlpha))
 
         'planets
 
@@ -393,7 +393,7 @@ Public Class ProximaCentauriSS
 
         'option
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(1155, 20, 125, 20), Color.Black * 0.87)
-        Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & letstop, New Vector2(1155, 21), Color.White)
+        Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & autoCling, New Vector2(1155, 21), Color.White)
 
         Globals.SpriteBatch.End()
     End Sub

@@ -9,7 +9,7 @@ Imports Microsoft.Xna.Framework.Input
 Public Class StarModule : Inherits BaseScreen
     Private AniTime As Double
     Private limit As Integer
-    Public Shared Alerens As Dortero_AI()
+    Public Shared Aliens As Dortero_AI()
     Private sters As Rectangle()
     ''' <summary>
     ''' Multiplies the star's 50 px base size.
@@ -26,9 +26,9 @@ Public Class StarModule : Inherits BaseScreen
     ''' <summary>
     ''' Per-body textures, indexed in parallel with CB_StarModule.
     ''' </summary>
-    Public Shared Planyets As Texture2D()
+    Public Shared PlanetPictures As Texture2D()
     Private diro As Integer
-    Private letstop As Boolean
+    Private autoCling As Boolean
     Public Shared freeze As Boolean
     Private blazin As Boolean
     Private dir As Integer
@@ -73,12 +73,12 @@ Public Class StarModule : Inherits BaseScreen
         If loaded <> PCInfo.Seed & "/" & PCInfo.StarNo Then
             loaded = PCInfo.Seed & "/" & PCInfo.StarNo
             limiter = DataBase.CB_StarModule.Length - 1 - DataBase.LOAD_StarModule(PCInfo.StarNo)
-            Planyets = DataBase.Photigropho
+            PlanetPictures = DataBase.BodyPictures
             ' Aliens wait in world coordinates inside the radar's +-26000, away from the arrival point.
-            ReDim Alerens(If(Stars.Locations(PCInfo.StarNo).Aliens, Randomz.GetRandom(2, 6), 0) - 1)
-            For i As Integer = 0 To Alerens.Length - 1
+            ReDim Aliens(If(Stars.Locations(PCInfo.StarNo).Aliens, Randomz.GetRandom(2, 6), 0) - 1)
+            For i As Integer = 0 To Aliens.Length - 1
                 Dim r As Double = Randomz.GetRandom(4000, 25000), a As Double = Randomz.GetRandom(0, 628) / 100
-                Alerens(i) = New Dortero_AI With {.location = New Vector2(CSng(640 + r * Math.Cos(a)), CSng(360 + r * Math.Sin(a))), .rotation = CSng(a)}
+                Aliens(i) = New Dortero_AI With {.location = New Vector2(CSng(640 + r * Math.Cos(a)), CSng(360 + r * Math.Sin(a))), .rotation = CSng(a)}
             Next
         End If
     End Sub
@@ -190,10 +190,10 @@ Public Class StarModule : Inherits BaseScreen
             End If
 
             If Input.KeyPressed(Keys.Tab) Then
-                If letstop Then
-                    letstop = False
+                If autoCling Then
+                    autoCling = False
                 Else
-                    letstop = True
+                    autoCling = True
                 End If
             End If
 
@@ -282,9 +282,9 @@ Public Class StarModule : Inherits BaseScreen
             Next
 
             ' Flying into an alien starts a battle; that alien is gone when the ship comes back.
-            For Each al In Alerens
+            For Each al In Aliens
                 If al.Hitbox() Then
-                    Alerens = Alerens.Where(Function(x) x IsNot al).ToArray()
+                    Aliens = Aliens.Where(Function(x) x IsNot al).ToArray()
                     ScreenManager.AddScreen(New Battle)
                     ScreenManager.UnloadScreen("StarModule")
                     Exit For
@@ -311,7 +311,7 @@ Public Class StarModule : Inherits BaseScreen
                         PCInfo.BodyName = DataBase.CB_StarModule(n).Name
                         Prompt = 2
                         ' With Auto Cling on, flying over a body stops the ship by pausing the tick.
-                        If letstop Then paused = True
+                        If autoCling Then paused = True
                         CelestialBodyMenu.type = DataBase.CB_StarModule(n).Type
                         PCInfo.Body = n
                     End If
@@ -325,7 +325,7 @@ Public Class StarModule : Inherits BaseScreen
                     If x0 < GameSize.X / 2 And x1 > GameSize.X / 2 And y0 < GameSize.Y / 2 And y1 > GameSize.Y / 2 Then
                         PCInfo.BodyName = DataBase.CB_StarModule(n).Name
                         Prompt = 1
-                        If letstop Then paused = True
+                        If autoCling Then paused = True
                         CelestialBodyMenu.type = DataBase.CB_StarModule(n).Type
                         PCInfo.Body = n
                     End If
@@ -375,10 +375,10 @@ Public Class StarModule : Inherits BaseScreen
         ' The star is centered on the 1280x720 screen and shifted by offset. With scale = 2 it is
         ' 100 px wide, with its top-left at offset + (590, 310).
         SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(129, 333, 62, 62), DataBase.CB_StarModule(0).Colour)
-        ' Glow alpha grows with brightness: at brightness.X = 255, 255^1.2 ≈ 772, so AL ≈ 255 and
-        ' the overlay is opaque. At about 183 or below AL is 0 or negative, and XNA's Color
+        ' Glow alpha grows with brightness: at brightness.X = 255, 255^1.2 ≈ 772, so glowAlpha ≈ 255 and
+        ' the overlay is opaque. At about 183 or below glowAlpha is 0 or negative, and XNA's Color
         ' constructor clamps that to fully transparent.
-        Dim AL As Integer = CInt((brightness.X ^ 1.2) - 517) : SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, AL))
+        Dim glowAlpha As Integer = CInt((brightness.X ^ 1.2) - 517) : SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, glowAlpha))
         ' Index 0 is the star, already drawn above. limiter drops that many entries from the end
         ' of the list.
         For zx = 1 To DataBase.CB_StarModule.Length - 1 - limiter
@@ -453,9 +453,9 @@ Public Class StarModule : Inherits BaseScreen
                             If DataBase.CB_StarModule(zx).Name.Contains("Asteroid") Then
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(DataBase.CB_StarModule(zx).Drawpt.X, DataBase.CB_StarModule(zx).Drawpt.Y, DataBase.CB_StarModule(zx).DrawSz.X, DataBase.CB_StarModule(zx).DrawSz.Y), New Rectangle(3, 8, 21, 18), DataBase.CB_StarModule(zx).Colour, DataBase.CB_StarModule(zx).Rotation, New Vector2(10, 12), SpriteEffects.None, 0)
                             Else
-                                ' Planyets is indexed with the same zx as CB_StarModule, so it
+                                ' PlanetPictures is indexed with the same zx as CB_StarModule, so it
                                 ' must be at least as long and in the same order.
-                                SpriteBatch.Draw(Planyets(zx), New Rectangle(DataBase.CB_StarModule(zx).Drawpt.X, DataBase.CB_StarModule(zx).Drawpt.Y, DataBase.CB_StarModule(zx).DrawSz.X, DataBase.CB_StarModule(zx).DrawSz.Y), New Rectangle(0, 0, 31, 31), Color.White, DataBase.CB_StarModule(zx).Rotation, New Vector2(15.5F, 15.5F), SpriteEffects.None, 0)
+                                SpriteBatch.Draw(PlanetPictures(zx), New Rectangle(DataBase.CB_StarModule(zx).Drawpt.X, DataBase.CB_StarModule(zx).Drawpt.Y, DataBase.CB_StarModule(zx).DrawSz.X, DataBase.CB_StarModule(zx).DrawSz.Y), New Rectangle(0, 0, 31, 31), Color.White, DataBase.CB_StarModule(zx).Rotation, New Vector2(15.5F, 15.5F), SpriteEffects.None, 0)
 
                                 SpriteBatch.Draw(Textures.SS, New Rectangle(DataBase.CB_StarModule(zx).Drawpt.X, DataBase.CB_StarModule(zx).Drawpt.Y, DataBase.CB_StarModule(zx).DrawSz.X, DataBase.CB_StarModule(zx).DrawSz.Y), New Rectangle(129, 396, 31, 31), Color.White, DataBase.CB_StarModule(zx).Rotation, New Vector2(15.5F, 15.5F), SpriteEffects.None, 0)
                             End If
@@ -485,17 +485,17 @@ Public Class StarModule : Inherits BaseScreen
                 End If
             Next xx
         Next yx
-        ' Alerens is read only when the current star has aliens, and then it must be non-null.
+        ' Aliens is read only when the current star has aliens, and then it must be non-null.
         If Stars.Locations(PCInfo.StarNo).Aliens Then
-            For yx = 0 To Alerens.Length - 1
+            For yx = 0 To Aliens.Length - 1
                 ' Aliens are culled to the 1280x720 screen. Their location is the sprite center,
                 ' so the left margin of -25 and top margin of -19 are half the drawn 50x38 size.
-                If Alerens(yx).location.X + offset.X < 1280 And Alerens(yx).location.X + offset.X > -25 And Alerens(yx).location.Y + offset.Y < 720 And Alerens(yx).location.Y + offset.Y > -19 Then
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(Alerens(yx).location.X + offset.X, Alerens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.White, Alerens(yx).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
+                If Aliens(yx).location.X + offset.X < 1280 And Aliens(yx).location.X + offset.X > -25 And Aliens(yx).location.Y + offset.Y < 720 And Aliens(yx).location.Y + offset.Y > -19 Then
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(Aliens(yx).location.X + offset.X, Aliens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.White, Aliens(yx).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
                     ' The red copy is drawn only on frames where the roll returns 1, so a hit ship
                     ' flickers.
-                    If Alerens(yx).hit And Randomz.GetRandom(0, 2) = 1 Then
-                        SpriteBatch.Draw(Textures.SS, New Rectangle(Alerens(yx).location.X + offset.X, Alerens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.Red, Alerens(yx).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
+                    If Aliens(yx).hit And Randomz.GetRandom(0, 2) = 1 Then
+                        SpriteBatch.Draw(Textures.SS, New Rectangle(Aliens(yx).location.X + offset.X, Aliens(yx).location.Y + offset.Y, 50, 38), New Rectangle(444, 14, 25, 19), Color.Red, Aliens(yx).rotation, New Vector2(12.5, 9.5), SpriteEffects.None, 0)
                     End If
                 End If
             Next
@@ -503,18 +503,18 @@ Public Class StarModule : Inherits BaseScreen
 
         ' The ship faces its velocity. hvel = 3, vvel = 0 gives π/2, and at rest Atan2(0, 0) is 0,
         ' so the sprite is drawn unrotated.
-        Dim tn As Single = Math.Atan2(hvel, vvel)
+        Dim rot As Single = Math.Atan2(hvel, vvel)
         'Draw Ship
         If blazin Then
             ' The two thrust frames differ in height but share the origin (9, 10), so the ship's
             ' pivot stays still. aminate above 10 selects the first frame.
             If aminate > 10 Then
-                SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2, GameSize.Y / 2, 36, 42), New Rectangle(148, 108, 18, 21), Color.White, tn, New Vector2(9, 10), SpriteEffects.None, 0)
+                SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2, GameSize.Y / 2, 36, 42), New Rectangle(148, 108, 18, 21), Color.White, rot, New Vector2(9, 10), SpriteEffects.None, 0)
             Else
-                SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2, GameSize.Y / 2, 36, 44), New Rectangle(167, 108, 18, 22), Color.White, tn, New Vector2(9, 10), SpriteEffects.None, 0)
+                SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2, GameSize.Y / 2, 36, 44), New Rectangle(167, 108, 18, 22), Color.White, rot, New Vector2(9, 10), SpriteEffects.None, 0)
             End If
         Else
-            SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2, GameSize.Y / 2, 36, 40), New Rectangle(129, 108, 18, 20), Color.White, tn, New Vector2(9, 10), SpriteEffects.None, 0)
+            SpriteBatch.Draw(Textures.SS, New Rectangle(GameSize.X / 2, GameSize.Y / 2, 36, 40), New Rectangle(129, 108, 18, 20), Color.White, rot, New Vector2(9, 10), SpriteEffects.None, 0)
         End If
         ' The pointer angle follows the star, which is drawn at offset + (640, 360). An offset of
         ' (0, -100) gives 0, and (100, 0) gives π/2. The origin (3.5, 25) makes it orbit the
@@ -573,7 +573,7 @@ Public Class StarModule : Inherits BaseScreen
         ' 0.87 keeps the label backdrop slightly see-through.
         SpriteBatch.Draw(Textures.Null, New Rectangle(1155, 20, 125, 20), (Color.Black * 0.87))
         ' CStr of a Boolean prints True or False.
-        SpriteBatch.DrawString(Arial_16, "Auto Cling: " & CStr(letstop), New Vector2(1155, 21), Color.White)
+        SpriteBatch.DrawString(Arial_16, "Auto Cling: " & CStr(autoCling), New Vector2(1155, 21), Color.White)
 
         If Stars.Locations(PCInfo.StarNo).Aliens Then
             SpriteBatch.Draw(Textures.SS, New Rectangle(0, 560, 160, 160), New Rectangle(229, 453, 26, 26), Color.White)
@@ -582,11 +582,11 @@ Public Class StarModule : Inherits BaseScreen
             ' is a little more than 2π.
             SpriteBatch.Draw(Textures.SS, New Rectangle(80, 640, 80, 1), New Rectangle(229, 482, 26, 1), Color.White, DateTime.Now.Millisecond / 157, New Vector2(0, 0), SpriteEffects.None, 0)
 
-            For yx = 0 To Alerens.Length - 1
+            For yx = 0 To Aliens.Length - 1
                 ' Aliens within ±26000 world units are plotted at 1/500 scale. 26000 / 500 = 52 px
                 ' from the radar center at (80, 640), which stays inside the 160 px panel.
-                If Alerens(yx).location.X + offset.X - 640 < 26000 And Alerens(yx).location.X + offset.X - 640 > -26000 And Alerens(yx).location.Y + offset.Y - 480 > -26000 And Alerens(yx).location.Y + offset.Y - 480 < 26000 Then
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(80 + (Alerens(yx).location.X + offset.X - 640) / 500, 640 + (Alerens(yx).location.Y + offset.Y - 480) / 500, 2, 2), New Rectangle(229, 486, 5, 5), Color.White)
+                If Aliens(yx).location.X + offset.X - 640 < 26000 And Aliens(yx).location.X + offset.X - 640 > -26000 And Aliens(yx).location.Y + offset.Y - 480 > -26000 And Aliens(yx).location.Y + offset.Y - 480 < 26000 Then
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(80 + (Aliens(yx).location.X + offset.X - 640) / 500, 640 + (Aliens(yx).location.Y + offset.Y - 480) / 500, 2, 2), New Rectangle(229, 486, 5, 5), Color.White)
                 End If
             Next
         End If

@@ -22,7 +22,7 @@ Public Class SunSS
     Private mt As Integer
     Private missilea As Missile()
     Private diro As Integer
-    Private letstop As Boolean
+    Private autoCling As Boolean
     Public Shared freeze As Boolean
     Private blazin As Boolean
     Private dir As Integer
@@ -146,7 +146,7 @@ Public Class SunSS
                 End If
             End If
 
-            If Input.KeyPressed(Keys.Tab) Then letstop = Not letstop
+            If Input.KeyPressed(Keys.Tab) Then autoCling = Not autoCling
         End If
     End Sub
 
@@ -248,7 +248,7 @@ Public Class SunSS
                         PCInfo.BodyName = DataBase.CB_SunSS(n).Name
                         Prompt = 2
                         ' With Auto Cling on, flying over a body stops the ship by pausing the tick.
-                        If letstop Then paused = True
+                        If autoCling Then paused = True
                         CelestialBodyMenu.type = DataBase.CB_SunSS(n).Type
                         PCInfo.Body = n
                     End If
@@ -261,7 +261,7 @@ Public Class SunSS
                     If x0 < Globals.GameSize.X / 2 And x1 > Globals.GameSize.X / 2 And y0 < Globals.GameSize.Y / 2 And y1 > Globals.GameSize.Y / 2 Then
                         PCInfo.BodyName = DataBase.CB_SunSS(n).Name
                         Prompt = 1
-                        If letstop Then paused = True
+                        If autoCling Then paused = True
                         CelestialBodyMenu.type = DataBase.CB_SunSS(n).Type
                         PCInfo.Body = n
                     End If
@@ -308,8 +308,8 @@ Public Class SunSS
 
         ' Alpha for the glow layer. Color clamps to 0..255, so below a brightness of about 183 the
         ' glow is invisible. At 255 the alpha is about 772-517 = 255.
-        Dim lmt As Integer = CInt((brightness.X ^ 1.2) - 517)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, lmt))
+        Dim glowAlpha As Integer = CInt((brightness.X ^ 1.2) - 517)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, glowAlpha))
 
         ' Entry 0 is the sun, drawn above, so this loop starts at 1.
         For i As Integer = 1 To DataBase.CB_SunSS.Length - 1
@@ -441,7 +441,7 @@ Public Class SunSS
 
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(1155, 20, 125, 20), Color.Black * 0.87F)
         ' Concatenating the Boolean prints "True" or "False".
-        Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & letstop, New Vector2(1155, 21), Color.White)
+        Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & autoCling, New Vector2(1155, 21), Color.White)
         ' With Deferred sorting, all queued sprites are drawn here.
         Globals.SpriteBatch.End()
     End Sub

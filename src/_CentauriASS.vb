@@ -24,7 +24,7 @@ Public Class αCentauriASS
     Private AniTime As Double
     Private limit As Integer
 
-    Private letstop As Boolean
+    Private autoCling As Boolean
     Public Shared freeze As Boolean
     Private blazin As Boolean
     Private dir As Integer
@@ -142,7 +142,7 @@ Public Class αCentauriASS
             End If
             If Input.KeyPressed(Keys.Tab) Then
                 ' Tab only flips the flag. Its state is what the Auto Cling label shows.
-                If letstop Then letstop = False Else letstop = True
+                If autoCling Then autoCling = False Else autoCling = True
             End If
 
         Else
@@ -156,7 +156,7 @@ Public Class αCentauriASS
         SpriteBatch.Begin(SpriteSortMode.Deferred, BlendState.AlphaBlend, SamplerState.PointClamp, DepthStencilState.Default, RasterizerState.CullNone)
         ' The star is centred on (640 + offset.X, 360 + offset.Y) and is 50 times scale pixels
         ' wide. At scale 2 with no pan it covers 100 by 100 pixels from (590, 310).
-        Dim x1 As Integer
+        Dim glowAlpha As Integer
         'inital draw call
         'Draw starS
         SpriteBatch.Draw(
@@ -166,13 +166,13 @@ Public Class αCentauriASS
                 DataBase.CB_αCentauriASS(0).Colour)
 
         'point lighting to planets
-        x1 = ((Pow(brightness.X, 1.2)) - 517)
+        glowAlpha = ((Pow(brightness.X, 1.2)) - 517)
 
         SpriteBatch.Draw(
                 Textures.SS,
                 New Rectangle(offset.X + (640 - (25 * scale)), offset.Y + (360 - (25 * scale)), 50 * scale, 50 * scale),
                 New Rectangle(1 + (128 * 2), (1 * 331) + 1 + (2 * 1), (0 * 62) + (0 * 1) + 61, 61),
-                New Color(brightness.X, brightness.X, brightness.X, x1)
+                New Color(brightness.X, brightness.X, brightness.X, glowAlpha)
                 )
 
         ' Starts at 1 because index 0 is the star, which is drawn above. A body is skipped unless
@@ -400,7 +400,7 @@ Public Class αCentauriASS
         SpriteBatch.Draw(
             Textures.Null, New Rectangle(1155, 20, 125, 20), Color.Black * 0.87!)
         ' Concatenating the Boolean shows True or False.
-        SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & letstop, New Vector2(1155, 21), Color.White)
+        SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & autoCling, New Vector2(1155, 21), Color.White)
 
         ' Must pair with the Begin above, and every draw in this method falls between them.
         SpriteBatch.End()

@@ -9,7 +9,7 @@ Public Class αCentauriBSS : Inherits BaseScreen
     Public Shared offsetRAW As Point
     Dim paused As Boolean
     Dim mt As Integer
-    Dim letstop As Boolean
+    Dim autoCling As Boolean
     Public Shared freeze As Boolean
     Dim blazin As Boolean
     Dim dir As Integer
@@ -34,10 +34,10 @@ Public Class αCentauriBSS : Inherits BaseScreen
         ' The result is a Double rounded into an Integer, so the alpha stays at or below zero
         ' until brightness.X reaches about 183. For example, 200 gives 200^1.2 ≈ 577, so the alpha
         ' is 60, and 255 gives about 256.
-        Dim brit As Integer = brightness.X ^ 1.2 - 517
+        Dim glowAlpha As Integer = brightness.X ^ 1.2 - 517
         ' The glow uses the same square as the sun and is drawn after it, so it sits on top,
-        ' tinted grey by brightness.X and faded by brit.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, brit))
+        ' tinted grey by brightness.X and faded by glowAlpha.
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, glowAlpha))
         'SSFG
         For i = 1 To DataBase.CB_SunSS.Length - 1 - limiter
             If DataBase.CB_SunSS(i).Drawable Then
@@ -165,7 +165,7 @@ Public Class αCentauriBSS : Inherits BaseScreen
         'autoClingInfo
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(1155, 20, 125, 20), Color.Black * 0.87F)
         ' The Boolean is joined as text, so it shows True or False.
-        Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & letstop, New Vector2(1155, 21), Color.White)
+        Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Auto Cling: " & autoCling, New Vector2(1155, 21), Color.White)
         Globals.SpriteBatch.End()
     End Sub
 End Class

@@ -97,8 +97,8 @@ Public Class FrontTests
     <Fact>
     Public Sub PullLiesAlongTheLongerSide()
         Dim kept = Atoms.Bodies
-        Dim a As New Pluxars With {.qq = 0, .Size = 10, .LouX = 100, .Louy = 100, .HVEL = 0, .VVEL = 0}
-        Atoms.Bodies = {a, New Pluxars With {.qq = 1, .Size = 10, .LouX = 100, .Louy = 200}}
+        Dim a As New Pluxars With {.Index = 0, .Size = 10, .LouX = 100, .Louy = 100, .HVEL = 0, .VVEL = 0}
+        Atoms.Bodies = {a, New Pluxars With {.Index = 1, .Size = 10, .LouX = 100, .Louy = 200}}
         a.Logik()
         Assert.Equal(0.0F, a.HVEL)
         Assert.True(a.VVEL > 0)

@@ -65,8 +65,8 @@ Public Class StarTests
     <Fact>
     Public Sub BattleWonReturnsToTheStarOnce()
         Arrive(Star(True))
-        Dim count = StarModule.Alerens.Length
-        StarModule.offset = New Point(640 - StarModule.Alerens(0).location.X, 360 - StarModule.Alerens(0).location.Y)
+        Dim count = StarModule.Aliens.Length
+        StarModule.offset = New Point(640 - StarModule.Aliens(0).location.X, 360 - StarModule.Aliens(0).location.Y)
         Frames(2)
         Assert.Equal({"Battle"}, Names())
         PlayerShit.Damage = 100
@@ -84,7 +84,7 @@ Public Class StarTests
         Press(Keys.Enter)
         Frames(2)
         Assert.Equal({"StarModule"}, Names())
-        Assert.Equal(count - 1, StarModule.Alerens.Length)
+        Assert.Equal(count - 1, StarModule.Aliens.Length)
     End Sub
 
     <Fact>
