@@ -49,7 +49,7 @@ Public Class DataBase
         Upgrades(0).Type = 0
         Upgrades(0).Uses = 1
         Upgrades(0).Material = 0
-        Upgrades(0).Material_ = 0
+        Upgrades(0).MaterialCost = 0
 
         Upgrades(1).Name = "Solar Engine"
         Upgrades(1).Consumption = 0.5F
@@ -60,7 +60,7 @@ Public Class DataBase
         ' Material numbers line up with OresINDEX indices: Gold Wiring uses 16 (Gold) and Titanium
         ' Drill uses 15 (Titanium).
         Upgrades(1).Material = 6
-        Upgrades(1).Material_ = 20
+        Upgrades(1).MaterialCost = 20
         Upgrades(1).Uses = 1
 
         Upgrades(2).Name = "Nuclear Engine"
@@ -71,7 +71,7 @@ Public Class DataBase
         Upgrades(2).Type = 0
         Upgrades(2).Uses = 1
         Upgrades(2).Material = 0
-        Upgrades(2).Material_ = 0
+        Upgrades(2).MaterialCost = 0
 
         Upgrades(3).Name = "InterGalactic Engine"
         Upgrades(3).Consumption = 1.0F
@@ -81,14 +81,14 @@ Public Class DataBase
         Upgrades(3).Type = 0
         Upgrades(3).Uses = 1
         Upgrades(3).Material = 0
-        Upgrades(3).Material_ = 0
+        Upgrades(3).MaterialCost = 0
 
         Upgrades(4).Name = "Li-ion Battery"
         Upgrades(4).Consumption = 0.8F
         Upgrades(4).FuelMax = 1.3F
         Upgrades(4).Cost = 52000
         Upgrades(4).Material = 10
-        Upgrades(4).Material_ = 35
+        Upgrades(4).MaterialCost = 35
         Upgrades(4).EngineReq = 2
         Upgrades(4).Uses = 1
 
@@ -97,7 +97,7 @@ Public Class DataBase
         Upgrades(5).FuelMax = 1.5F
         Upgrades(5).Cost = 49000
         Upgrades(5).Material = 13
-        Upgrades(5).Material_ = 60
+        Upgrades(5).MaterialCost = 60
         Upgrades(5).EngineReq = 1
         Upgrades(5).Uses = 1
 
@@ -106,7 +106,7 @@ Public Class DataBase
         Upgrades(6).FuelMax = 1.0F
         Upgrades(6).Cost = 12000
         Upgrades(6).Material = 16
-        Upgrades(6).Material_ = 80
+        Upgrades(6).MaterialCost = 80
         Upgrades(6).EngineReq = 0
         Upgrades(6).Uses = 1
 
@@ -115,7 +115,7 @@ Public Class DataBase
         Upgrades(7).FuelMax = 1.0F
         Upgrades(7).Cost = 230000
         Upgrades(7).Material = 18
-        Upgrades(7).Material_ = 20
+        Upgrades(7).MaterialCost = 20
         Upgrades(7).EngineReq = 0
         Upgrades(7).Uses = 1
 
@@ -124,35 +124,35 @@ Public Class DataBase
         Upgrades(8).Speed = 1.2F
         Upgrades(8).Cost = 3000
         Upgrades(8).Material = 2
-        Upgrades(8).Material_ = 12
+        Upgrades(8).MaterialCost = 12
         Upgrades(8).Uses = 5
 
         Upgrades(9).Name = "Heat Shield"
         Upgrades(9).Speed = 1.1F
         Upgrades(9).Cost = 11000
         Upgrades(9).Material = 6
-        Upgrades(9).Material_ = 10
+        Upgrades(9).MaterialCost = 10
         Upgrades(9).Uses = 1
 
         Upgrades(10).Name = "Advanced Heat Shield"
         Upgrades(10).Speed = 2.1F
         Upgrades(10).Cost = 14000
         Upgrades(10).Material = 12
-        Upgrades(10).Material_ = 11
+        Upgrades(10).MaterialCost = 11
         Upgrades(10).Uses = 1
 
         Upgrades(11).Name = "Premium Heat Shield"
         Upgrades(11).Speed = 4.2F
         Upgrades(11).Cost = 16000
         Upgrades(11).Material = 15
-        Upgrades(11).Material_ = 10
+        Upgrades(11).MaterialCost = 10
         Upgrades(11).Uses = 1
 
         Upgrades(12).Name = "Advanced Deployment System"
         Upgrades(12).Speed = 1.4F
         Upgrades(12).Cost = 7000
         Upgrades(12).Material = 18
-        Upgrades(12).Material_ = 4
+        Upgrades(12).MaterialCost = 4
         Upgrades(12).Uses = 1
 
         Upgrades(13).Name = "Iron Drill"
@@ -160,7 +160,7 @@ Public Class DataBase
         Upgrades(13).Power = 1.1F
         Upgrades(13).Cost = 2000
         Upgrades(13).Material = 1
-        Upgrades(13).Material_ = 5
+        Upgrades(13).MaterialCost = 5
         Upgrades(13).Uses = 1
 
         Upgrades(14).Name = "Electrical Shielding"
@@ -168,7 +168,7 @@ Public Class DataBase
         Upgrades(14).Power = 0.9F
         Upgrades(14).Cost = 1500
         Upgrades(14).Material = 3
-        Upgrades(14).Material_ = 3
+        Upgrades(14).MaterialCost = 3
         Upgrades(14).Uses = 1
 
         Upgrades(15).Name = "Nickel Plating"
@@ -176,7 +176,7 @@ Public Class DataBase
         Upgrades(15).Power = 1.0F
         Upgrades(15).Cost = 3000
         Upgrades(15).Material = 7
-        Upgrades(15).Material_ = 5
+        Upgrades(15).MaterialCost = 5
         Upgrades(15).Uses = 1
 
         Upgrades(16).Name = "Magnesium Alloy Drill"
@@ -184,7 +184,7 @@ Public Class DataBase
         Upgrades(16).Power = 0.7F
         Upgrades(16).Cost = 5000
         Upgrades(16).Material = 11
-        Upgrades(16).Material_ = 5
+        Upgrades(16).MaterialCost = 5
         Upgrades(16).Uses = 1
 
         Upgrades(17).Name = "Titanium Drill"
@@ -192,7 +192,7 @@ Public Class DataBase
         Upgrades(17).Power = 0.8F
         Upgrades(17).Cost = 21000
         Upgrades(17).Material = 15
-        Upgrades(17).Material_ = 5
+        Upgrades(17).MaterialCost = 5
         Upgrades(17).Uses = 1
 
         Upgrades(18).Name = "Cobalt Alloy Drill"
@@ -200,7 +200,7 @@ Public Class DataBase
         Upgrades(18).Power = 0.9F
         Upgrades(18).Cost = 35000
         Upgrades(18).Material = 17
-        Upgrades(18).Material_ = 5
+        Upgrades(18).MaterialCost = 5
         Upgrades(18).Uses = 1
 
         Upgrades(19).Name = "Missiles (x5)"

@@ -59,7 +59,7 @@ Public Class Galaxy_Map
             Select Case PCInfo.StarName
                 Case "Sun"
                     ScreenManager.AddScreen(New HyperDrive)
-                    HyperDrive.Route.X = PCInfo.StarNoNe
+                    HyperDrive.Route.X = PCInfo.CurrentStarNo
                     HyperDrive.Route.Y = 0
                     SunSS.scene = True
                     SunSS.freeze = True
@@ -73,7 +73,7 @@ Public Class Galaxy_Map
                     ScreenManager.UnloadScreen("Galaxy Map")
                 Case Else
                     ScreenManager.AddScreen(New HyperDrive)
-                    HyperDrive.Route.X = PCInfo.StarNoNe
+                    HyperDrive.Route.X = PCInfo.CurrentStarNo
                     HyperDrive.Route.Y = goingto
                     StarModule.scene = True
                     StarModule.freeze = True

@@ -8,7 +8,7 @@ End Class
 ''' Gates the debug keys; shadows System.Diagnostics.Debug inside the project.
 ''' </summary>
 Public Class Debug
-    Public Shared yes As Boolean = False
+    Public Shared Enabled As Boolean = False
 End Class
 ''' <summary>
 ''' Asks Game1 to toggle vsync on its next Update.

@@ -58,7 +58,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
     Public Shared deathtype As Integer = 0
 
     Public Overrides Sub HandleInput()
-        If Debug.yes = True Then
+        If Debug.Enabled = True Then
             ' A debug key that regenerates terrain and restarts the descent at height 450. It also
             ' resets the crash countdown.
             If Input.KeyPressed(Keys.Z) = True Then

@@ -37,7 +37,7 @@ Public Class HELP
         If Input.KeyDown(Keys.D) Or Input.KeyDown(Keys.Right) Then
             offset.X += 1
         End If
-        If Input.KeyPressed(Keys.M) And Debug.yes Then
+        If Input.KeyPressed(Keys.M) And Debug.Enabled Then
             Console.WriteLine(offset)
         End If
     End Sub

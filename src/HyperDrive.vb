@@ -37,7 +37,7 @@ Public Class HyperDrive
                     ScreenManager.UnloadScreen("HyperDrive")
             End Select
             ' Records the destination as current only after the next screen is queued.
-            PCInfo.StarNoNe = Route.Y
+            PCInfo.CurrentStarNo = Route.Y
         End If
     End Sub
 
@@ -51,7 +51,7 @@ Public Class HyperDrive
                     ScreenManager.AddScreen(New StarModule)
                     ScreenManager.UnloadScreen("HyperDrive")
             End Select
-            PCInfo.StarNoNe = Route.Y
+            PCInfo.CurrentStarNo = Route.Y
         End If
 
         AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
@@ -92,7 +92,7 @@ Public Class HyperDrive
                                 ScreenManager.AddScreen(New StarModule)
                                 ScreenManager.UnloadScreen("HyperDrive")
                         End Select
-                        PCInfo.StarNoNe = Route.Y
+                        PCInfo.CurrentStarNo = Route.Y
                     End If
                 End If
             End If

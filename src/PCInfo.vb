@@ -7,7 +7,7 @@ Public Class PCInfo
     Public Shared StarName, BodyName As String
     Public Shared POS_GM, POS_SS, POS_CB As Point
     Public Shared Body As Integer
-    Public Shared StarNoNe As Integer
+    Public Shared CurrentStarNo As Integer
     Public Shared Seed As Integer
     Public Shared Mater As Integer()
     ''' <summary>
@@ -17,7 +17,7 @@ Public Class PCInfo
         Cores = 0
         XThreds = 0
         StarNo = 0
-        StarNoNe = 0
+        CurrentStarNo = 0
         StarName = "Sun"
         BodyName = "None"
         POS_GM = Point.Zero

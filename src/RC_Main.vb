@@ -62,7 +62,7 @@ Public Class RC_Main
 
         'entering door checks--------------------------------------------------------------
         If (Input.KeyPressed(Keys.W) Or Input.KeyPressed(Keys.Up)) And player.Y > 440 And entering = 0 Then ' See if we should start moving the player
-            ' Zones are 150 wide every 200 pixels from 140, matching the doors drawn at 50 + z.
+            ' Zones are 150 wide every 200 pixels from 140, matching the doors drawn at 50 + doorShift.
             If player.X > 140 And (player.X + player.Width) < 290 Then
                 entering = 1
             ElseIf player.X > 340 And (player.X + player.Width) < 490 Then
@@ -93,30 +93,30 @@ Public Class RC_Main
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(0, 520, 1280, 200), New Color(187, 187, 187))
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 1280, 520), New Color(211, 211, 211))
 
-        Dim z As Integer = 90
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + z, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + z, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + z, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + z, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
+        Dim doorShift As Integer = 90
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Color.White)
 
         Select Case Math.Abs(entering) 'abs is a whole thing - even i don't know
             Case 1
                 ' Centres an opening of width openness in the 150-wide door; openness 50 gives x =
                 ' 140 + 50.
-                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + (75 - (openness / 2)) + z, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
+                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + (75 - (openness / 2)) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
             Case 2
-                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + (75 - (openness / 2)) + z, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
+                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + (75 - (openness / 2)) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
             Case 4
-                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + (75 - (openness / 2)) + z, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
+                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + (75 - (openness / 2)) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
 
             Case 5
-                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + (75 - (openness / 2)) + z, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
+                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + (75 - (openness / 2)) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Color.White)
         End Select
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(90 + z, 300, 70, 60), New Rectangle(301, 32, 7, 6), Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(290 + z, 300, 70, 60), New Rectangle(293, 32, 7, 6), Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(690 + z, 293, 70, 70), New Rectangle(329, 0, 14, 14), Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(890 + z, 300, 70, 60), New Rectangle(309, 32, 7, 6), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(90 + doorShift, 300, 70, 60), New Rectangle(301, 32, 7, 6), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(290 + doorShift, 300, 70, 60), New Rectangle(293, 32, 7, 6), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(690 + doorShift, 293, 70, 70), New Rectangle(329, 0, 14, 14), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(890 + doorShift, 300, 70, 60), New Rectangle(309, 32, 7, 6), Color.White)
 
         If walking Then
             If amination Mod 20 < 10 Then

@@ -110,8 +110,8 @@ Public Class RC_Store
         For I = 0 To DataBase.OresINDEX.Length - 2
             SpriteBatch.Draw(Textures.Null, New Rectangle(0, I * 31 + 30, 540, 30), Color.White)
             SpriteBatch.DrawString(Fonts.Arial_16, Entries(I).Text, New Vector2(2, I * 31 + 5 + 30), Color.Black)
-            Dim sd As String = (Round(DataBase.OresINDEX(I).Value, 2)).ToString("0.00")
-            Dim ssd As String = (Round(DataBase.OresINDEX(I).SValue, 2)).ToString("0.00")
+            Dim buyPrice As String = (Round(DataBase.OresINDEX(I).Value, 2)).ToString("0.00")
+            Dim sellPrice As String = (Round(DataBase.OresINDEX(I).SValue, 2)).ToString("0.00")
 
 
 
@@ -130,28 +130,28 @@ Public Class RC_Store
 
                     ' The price is right-aligned to x = 200 by the width of the number alone,
                     ' without the "$".
-                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & sd, New Vector2(200 - Fonts.Arial_14.MeasureString(sd).X, I * 31 + 5 + 30), Color.Green)
+                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & buyPrice, New Vector2(200 - Fonts.Arial_14.MeasureString(buyPrice).X, I * 31 + 5 + 30), Color.Green)
                 Else
-                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & sd, New Vector2(200 - Fonts.Arial_14.MeasureString(sd).X, I * 31 + 5 + 30), Color.Red)
+                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & buyPrice, New Vector2(200 - Fonts.Arial_14.MeasureString(buyPrice).X, I * 31 + 5 + 30), Color.Red)
                 End If
                 If PlayerShit.Ores(I) > 0 Then
 
-                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & ssd, New Vector2(490 - Fonts.Arial_14.MeasureString(ssd).X, I * 31 + 5 + 30), Color.Green)
+                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & sellPrice, New Vector2(490 - Fonts.Arial_14.MeasureString(sellPrice).X, I * 31 + 5 + 30), Color.Green)
                 Else
-                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & ssd, New Vector2(490 - Fonts.Arial_14.MeasureString(ssd).X, I * 31 + 5 + 30), Color.Red)
+                    SpriteBatch.DrawString(Fonts.Arial_14, "$" & sellPrice, New Vector2(490 - Fonts.Arial_14.MeasureString(sellPrice).X, I * 31 + 5 + 30), Color.Red)
                 End If
                 SpriteBatch.DrawString(Fonts.Arial_14, PlayerShit.Ores(I), New Vector2(320, I * 31 + 5 + 30), Color.Black)
             Else
 
                 If DataBase.OresINDEX(I).Value <= PlayerShit.Moneys Then
-                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & sd, New Vector2(200 - Fonts.Arial_16.MeasureString(sd).X, I * 31 + 5 + 30), Color.Green)
+                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & buyPrice, New Vector2(200 - Fonts.Arial_16.MeasureString(buyPrice).X, I * 31 + 5 + 30), Color.Green)
                 Else
-                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & sd, New Vector2(200 - Fonts.Arial_16.MeasureString(sd).X, I * 31 + 5 + 30), Color.Red)
+                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & buyPrice, New Vector2(200 - Fonts.Arial_16.MeasureString(buyPrice).X, I * 31 + 5 + 30), Color.Red)
                 End If
                 If PlayerShit.Ores(I) > 0 Then
-                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & ssd, New Vector2(490 - Fonts.Arial_16.MeasureString(ssd).X, I * 31 + 5 + 30), Color.Green)
+                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & sellPrice, New Vector2(490 - Fonts.Arial_16.MeasureString(sellPrice).X, I * 31 + 5 + 30), Color.Green)
                 Else
-                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & ssd, New Vector2(490 - Fonts.Arial_16.MeasureString(ssd).X, I * 31 + 5 + 30), Color.Red)
+                    SpriteBatch.DrawString(Fonts.Arial_16, "$" & sellPrice, New Vector2(490 - Fonts.Arial_16.MeasureString(sellPrice).X, I * 31 + 5 + 30), Color.Red)
                 End If
                 SpriteBatch.DrawString(Fonts.Arial_16, PlayerShit.Ores(I), New Vector2(320, I * 31 + 5 + 30), Color.Black)
 

@@ -6,7 +6,7 @@ Public Class Save
     Public Shared gam As String = "\EvraroGames\SpaceGame\"
     Public Shared loc As String = "C:\Users\" & Environment.UserName & "\AppData\Roaming" & gam
 
-    Public Shared Sub d()
+    Public Shared Sub Write()
 
         loc = "C:\Users\" + Environment.UserName + "\AppData\Roaming" & gam
 
@@ -61,7 +61,7 @@ Public Class Save
         str += PCInfo.POS_GM.Y & vbNewLine
         str += PCInfo.POS_SS.X & vbNewLine
         str += PCInfo.POS_SS.Y & vbNewLine
-        str += PCInfo.StarNoNe & vbNewLine
+        str += PCInfo.CurrentStarNo & vbNewLine
         str += PCInfo.StarNo & vbNewLine
         str += PCInfo.StarName & vbNewLine
         str += PCInfo.BodyName & vbNewLine
@@ -128,7 +128,7 @@ Public Class Save
             PCInfo.POS_GM.Y = CType(st(52), Integer)
             PCInfo.POS_SS.X = CType(st(53), Integer)
             PCInfo.POS_SS.Y = CType(st(54), Integer)
-            PCInfo.StarNoNe = CType(st(55), Integer)
+            PCInfo.CurrentStarNo = CType(st(55), Integer)
             PCInfo.StarNo = CType(st(56), Integer)
             PCInfo.StarName = st(57)
             PCInfo.BodyName = st(58)

@@ -9,18 +9,10 @@ Public Class Ship_Upgrade
     Public Cost As Single = 1
     'Type 0 = Engine, Type 1 = Shield, Type 2 = Gun
     Public Type As Integer = 0
-    'Materials
-    ' - 0=Nothing
-    ' - 1=Basic
-    ' - 2=Advanced
-    ' - 3=Alien //Special
+    'Material: the ore (an index of DataBase.OresINDEX) it costs
     Public Material As Integer = 0
-    'Materials (Secondary)
-    ' - 0=Nothing
-    ' - 1=Basic
-    ' - 2=Advanced
-    ' - 3=Alien //Special
-    Public Material_ As Integer = 0
+    'How much of that ore it costs
+    Public MaterialCost As Integer = 0
     'Number of uses before repairs are needed on part, only for things other than Engines
     Public Uses As Integer = 1
     'Rate of Fuel Consumption

@@ -30,7 +30,7 @@ Public Class TC_Main : Inherits BaseScreen
             player.Height += 2.2
         Loop Until player.Y = 460
 
-        Save.D()
+        Save.Write()
         ScrollText = News_Generic.TradeCentre()
         ScrollColour = Color.Yellow
     End Sub
@@ -135,37 +135,37 @@ Public Class TC_Main : Inherits BaseScreen
                                   RasterizerState.CullNone)
         ' This shifts the scene right by 90, so door 1 spans 140–290, which matches the first
         ' entry zone.
-        Dim CenterY As Integer = 90
+        Dim doorShift As Integer = 90
 
 
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(0, 520, 1280, 200), New Color(187, 187, 187))
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 1280, 520), New Color(211, 211, 211))
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + CenterY, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + CenterY, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(450 + CenterY, 370, 150, 150), New Rectangle(301, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + CenterY, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + CenterY, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(450 + doorShift, 370, 150, 150), New Rectangle(301, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + doorShift, 370, 150, 150), New Rectangle(281, 16, 15, 15), Microsoft.Xna.Framework.Color.White)
 
         ' Abs means a negative entering value still draws its door.
         Select Case Math.Abs(entering)
             ' The opening stays centred on the 150-wide door. For example, openness 150 starts
             ' it at the door's left edge.
-            Case 1 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + (75 - openness / 2) + CenterY, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
-            Case 2 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + (75 - openness / 2) + CenterY, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
-            Case 3 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(450 + (75 - openness / 2) + CenterY, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
-            Case 4 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + (75 - openness / 2) + CenterY, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
-            Case 5 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + (75 - openness / 2) + CenterY, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
+            Case 1 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(50 + (75 - openness / 2) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
+            Case 2 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(250 + (75 - openness / 2) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
+            Case 3 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(450 + (75 - openness / 2) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
+            Case 4 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(650 + (75 - openness / 2) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
+            Case 5 : Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(850 + (75 - openness / 2) + doorShift, 370, openness, 150), New Rectangle(297, 16, 3, 15), Microsoft.Xna.Framework.Color.White)
         End Select
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(90 + CenterY, 300, 70, 60), New Rectangle(301, 32, 7, 6), Microsoft.Xna.Framework.Color.White)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(290 + CenterY, 300, 70, 60), New Rectangle(293, 32, 7, 6), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(90 + doorShift, 300, 70, 60), New Rectangle(301, 32, 7, 6), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(290 + doorShift, 300, 70, 60), New Rectangle(293, 32, 7, 6), Microsoft.Xna.Framework.Color.White)
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(462 + CenterY, 312, 126, 45), New Rectangle(217, 410, 25, 9), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(462 + doorShift, 312, 126, 45), New Rectangle(217, 410, 25, 9), Microsoft.Xna.Framework.Color.White)
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(690 + CenterY, 293, 70, 70), New Rectangle(329, 0, 14, 14), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(690 + doorShift, 293, 70, 70), New Rectangle(329, 0, 14, 14), Microsoft.Xna.Framework.Color.White)
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(890 + CenterY, 300, 70, 60), New Rectangle(309, 32, 7, 6), Microsoft.Xna.Framework.Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(890 + doorShift, 300, 70, 60), New Rectangle(309, 32, 7, 6), Microsoft.Xna.Framework.Color.White)
 
 
         Dim CharD As New Rectangle(player.X + 10, player.Y, player.Width, player.Height)

@@ -96,7 +96,7 @@ Public Class TC_Upgrade
                             PlayerShit.fueltype = DataBase.Upgrades(MenuSelect).FuelType
                             PlayerShit.Moneys -= DataBase.Upgrades(MenuSelect).Cost
                             DataBase.Upgrades(MenuSelect).Uses -= 1
-                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect).Material) -= DataBase.Upgrades(MenuSelect).Material_
+                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect).Material) -= DataBase.Upgrades(MenuSelect).MaterialCost
                             ' Buying the engine in row 0 sets EngineType to 1. Row 3 is always
                             ' disabled in reloadMenu, so only types 1 to 3 can be set here.
                             PlayerShit.EngineType = MenuSelect + 1
@@ -117,7 +117,7 @@ Public Class TC_Upgrade
                             PlayerShit.consumption *= DataBase.Upgrades(MenuSelect + 4).Consumption
                             PlayerShit.fuelmax *= DataBase.Upgrades(MenuSelect + 4).FuelMax
                             PlayerShit.ShipFuelmax *= DataBase.Upgrades(MenuSelect + 4).FuelMax
-                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 4).Material) -= DataBase.Upgrades(MenuSelect + 4).Material_
+                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 4).Material) -= DataBase.Upgrades(MenuSelect + 4).MaterialCost
 
                             PlayerShit.fuel = PlayerShit.fuelmax
                             PlayerShit.ShipFuel = PlayerShit.ShipFuelmax
@@ -131,7 +131,7 @@ Public Class TC_Upgrade
                             PlayerShit.Upgrades(MenuSelect + 8) = True
                             PlayerShit.Moneys -= DataBase.Upgrades(MenuSelect + 8).Cost
                             PlayerShit.Parachutu *= DataBase.Upgrades(MenuSelect + 8).Speed
-                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 8).Material) -= DataBase.Upgrades(MenuSelect + 8).Material_
+                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 8).Material) -= DataBase.Upgrades(MenuSelect + 8).MaterialCost
                             DataBase.Upgrades(MenuSelect + 8).Uses -= 1
                         Else
                             menu = 0
@@ -142,7 +142,7 @@ Public Class TC_Upgrade
                             'buy this upgrade
                             PlayerShit.Upgrades(MenuSelect + 13) = True
                             PlayerShit.Moneys -= DataBase.Upgrades(MenuSelect + 13).Cost
-                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 13).Material) -= DataBase.Upgrades(MenuSelect + 13).Material_
+                            PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 13).Material) -= DataBase.Upgrades(MenuSelect + 13).MaterialCost
                             DataBase.Upgrades(MenuSelect + 13).Uses -= 1
                             PlayerShit.MiningMult *= DataBase.Upgrades(MenuSelect + 13).Gainz
                             PlayerShit.UsageRate *= DataBase.Upgrades(MenuSelect + 13).Power
@@ -180,7 +180,7 @@ Public Class TC_Upgrade
         End If
     End Sub
 
-    Sub reloadMenu(ByVal set0 As Boolean)
+    Sub reloadMenu(ByVal resetSelection As Boolean)
         Entries.Clear()
         'removes all entries
         Select Case menu
@@ -198,7 +198,7 @@ Public Class TC_Upgrade
                 For i As Integer = 0 To 3
                     ' Upgrade 3 (row 3) is always shown disabled, whatever the player owns or can
                     ' pay.
-                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).Material_ > PlayerShit.Ores(DataBase.Upgrades(i).Material) Or i = 3 Then
+                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(i).Material) Or i = 3 Then
                         AddEntry(DataBase.Upgrades(i).Name, False)
                     Else
                         AddEntry(DataBase.Upgrades(i).Name, True)
@@ -212,7 +212,7 @@ Public Class TC_Upgrade
                 For i As Integer = 4 To 7
                     ' Each row in this category is gated on its own EngineReq against the current
                     ' EngineType.
-                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).Material_ > PlayerShit.Ores(DataBase.Upgrades(i).Material) Or DataBase.Upgrades(i).EngineReq > PlayerShit.EngineType Then
+                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(i).Material) Or DataBase.Upgrades(i).EngineReq > PlayerShit.EngineType Then
                         AddEntry(DataBase.Upgrades(i).Name, False)
                     Else
                         AddEntry(DataBase.Upgrades(i).Name, True)
@@ -223,14 +223,14 @@ Public Class TC_Upgrade
                 'parachutes
                 If DataBase.Upgrades(8).Uses > 0 And
                     DataBase.Upgrades(8).Cost < PlayerShit.Moneys And
-                    DataBase.Upgrades(8).Material_ < PlayerShit.Ores(DataBase.Upgrades(8).Material) Then
+                    DataBase.Upgrades(8).MaterialCost < PlayerShit.Ores(DataBase.Upgrades(8).Material) Then
                     AddEntry(DataBase.Upgrades(8).Name, True)
                 Else
                     AddEntry(DataBase.Upgrades(8).Name, False)
                 End If
                 costs(0) = DataBase.Upgrades(8).Cost
                 For i As Integer = 9 To 12
-                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).Material_ > PlayerShit.Ores(DataBase.Upgrades(i).Material) Then
+                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(i).Material) Then
                         AddEntry(DataBase.Upgrades(i).Name, False)
                     Else
                         AddEntry(DataBase.Upgrades(i).Name, True)
@@ -240,7 +240,7 @@ Public Class TC_Upgrade
             Case 4
                 'drills
                 For i As Integer = 13 To 18
-                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).Material_ > PlayerShit.Ores(DataBase.Upgrades(i).Material) Then
+                    If PlayerShit.Upgrades(i) = True Or DataBase.Upgrades(i).Cost > PlayerShit.Moneys Or DataBase.Upgrades(i).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(i).Material) Then
                         AddEntry(DataBase.Upgrades(i).Name, False)
                     Else
                         AddEntry(DataBase.Upgrades(i).Name, True)
@@ -275,7 +275,7 @@ Public Class TC_Upgrade
 
         ' Pass True when switching menus so the cursor does not point past the new list. Pass
         ' False to keep the cursor after a purchase.
-        If set0 = True Then MenuSelect = 0
+        If resetSelection = True Then MenuSelect = 0
     End Sub
 
     Public Overrides Sub Update()
@@ -377,10 +377,10 @@ Public Class TC_Upgrade
 
             Select Case menu
                 Case 1
-                    If DataBase.Upgrades(MenuSelect).Material_ > PlayerShit.Ores(DataBase.Upgrades(MenuSelect).Material) Then
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect).Material).Name, New Vector2(0, 520), Color.Red)
+                    If DataBase.Upgrades(MenuSelect).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(MenuSelect).Material) Then
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect).Material).Name, New Vector2(0, 520), Color.Red)
                     Else
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect).Material).Name, New Vector2(0, 520), Color.Green)
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect).Material).Name, New Vector2(0, 520), Color.Green)
                     End If
                     ' Shows the stats the ship would have after buying: the current value times
                     ' the item's factor. For example, fuelmax 100 with FuelMax 1.5 shows 150.
@@ -401,10 +401,10 @@ Public Class TC_Upgrade
                             SpriteBatch.DrawString(Fonts.Arial_16, "Fuel Type: Ouranosium", New Vector2(0, 600), Color.Black)
                     End Select
                 Case 2
-                    If DataBase.Upgrades(MenuSelect + 4).Material_ > PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 4).Material) Then
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 4).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 4).Material).Name, New Vector2(0, 520), Color.Red)
+                    If DataBase.Upgrades(MenuSelect + 4).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 4).Material) Then
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 4).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 4).Material).Name, New Vector2(0, 520), Color.Red)
                     Else
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 4).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 4).Material).Name, New Vector2(0, 520), Color.Green)
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 4).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 4).Material).Name, New Vector2(0, 520), Color.Green)
                     End If
                     SpriteBatch.DrawString(Fonts.Arial_16, "Fuel Consumption: " & Math.Round(PlayerShit.consumption * DataBase.Upgrades(MenuSelect + 4).Consumption, 2), New Vector2(0, 540), Color.Black)
                     SpriteBatch.DrawString(Fonts.Arial_16, "Maximum Probe Fuel: " & Math.Round(PlayerShit.fuelmax * DataBase.Upgrades(MenuSelect + 4).FuelMax, 2), New Vector2(0, 560), Color.Black)
@@ -422,18 +422,18 @@ Public Class TC_Upgrade
                             SpriteBatch.DrawString(Fonts.Arial_16, "Engine Required: InterGalactic Engine", New Vector2(0, 600), Color.Black)
                     End Select
                 Case 3
-                    If DataBase.Upgrades(MenuSelect + 8).Material_ > PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 8).Material) Then
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 8).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 8).Material).Name, New Vector2(0, 520), Color.Red)
+                    If DataBase.Upgrades(MenuSelect + 8).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 8).Material) Then
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 8).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 8).Material).Name, New Vector2(0, 520), Color.Red)
                     Else
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 8).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 8).Material).Name, New Vector2(0, 520), Color.Green)
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 8).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 8).Material).Name, New Vector2(0, 520), Color.Green)
                     End If
                     SpriteBatch.DrawString(Fonts.Arial_16, "Parachute Drag: " & Math.Round(PlayerShit.Parachutu * DataBase.Upgrades(MenuSelect + 8).Speed, 2), New Vector2(0, 540), Color.Black)
                     SpriteBatch.DrawString(Fonts.Arial_16, "In Stock: " & DataBase.Upgrades(MenuSelect + 8).Uses, New Vector2(0, 560), Color.Black)
                 Case 4
-                    If DataBase.Upgrades(MenuSelect + 13).Material_ > PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 13).Material) Then
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 13).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 13).Material).Name, New Vector2(0, 520), Color.Red)
+                    If DataBase.Upgrades(MenuSelect + 13).MaterialCost > PlayerShit.Ores(DataBase.Upgrades(MenuSelect + 13).Material) Then
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 13).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 13).Material).Name, New Vector2(0, 520), Color.Red)
                     Else
-                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 13).Material_ & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 13).Material).Name, New Vector2(0, 520), Color.Green)
+                        SpriteBatch.DrawString(Fonts.Arial_16, "Material Cost: " & DataBase.Upgrades(MenuSelect + 13).MaterialCost & " " & DataBase.OresINDEX(DataBase.Upgrades(MenuSelect + 13).Material).Name, New Vector2(0, 520), Color.Green)
                     End If
 
                     SpriteBatch.DrawString(Fonts.Arial_16, "Mining Ore Rarity: " & Math.Round(PlayerShit.MiningMult * DataBase.Upgrades(MenuSelect + 13).Gainz, 2), New Vector2(0, 540), Color.Black)

@@ -16,12 +16,12 @@ Public Class TradeCentre
         Name = "TradeCentre"
         State = ScreenState.Active
         ' The pitch is read once here from the current alien. Changing alien later shows no new
-        ' text until Enter calls grab again.
-        grab()
+        ' text until Enter calls PickSpeech again.
+        PickSpeech()
     End Sub
     Public Overrides Sub HandleInput()
         If Input.KeyPressed(Keys.Enter) Then
-            grab()
+            PickSpeech()
             ' Setting spek does not restart the talking animation at once. Update picks it up only
             ' once the words countdown has reached -1.
             spek = True
@@ -32,7 +32,7 @@ Public Class TradeCentre
             ScreenManager.UnloadScreen("TradeCentre")
         End If
     End Sub
-    Public Sub grab()
+    Public Sub PickSpeech()
         ' Any alien value outside 0-3 leaves speech unchanged. Before the first match, that is the
         ' field's default line.
         Select Case alien

@@ -29,7 +29,7 @@ Public Class Weather
         End If
     End Sub
     Public Overrides Sub HandleInput()
-        If Debug.yes Then
+        If Debug.Enabled Then
             If Input.KeyPressed(Keys.NumPad1) Then
                 Type = 0
                 For i = 0 To particles.Length - 1

@@ -134,7 +134,7 @@ Public Class αCentauriASS
                     freeze = True
                     PCInfo.POS_SS = offset
                     PCInfo.StarName = "AlphaCentauriASS"
-                    PCInfo.StarNoNe = 1
+                    PCInfo.CurrentStarNo = 1
                     Orbit_Menu.type = DataBase.CB_αCentauriASS(PCInfo.Body).Type
 
                     ScreenManager.AddScreen(New CelestialBodyMenu)

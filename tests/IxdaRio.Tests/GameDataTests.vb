@@ -56,7 +56,7 @@ Public Class GameDataTests
         PCInfo.Seed = 4242
         PlayerShit.Moneys = 1234 : PlayerShit.Ores(5) = 7 : PlayerShit.Upgrades(21) = True
         DataBase.Upgrades(20).Uses = 0 : DataBase.Upgrades(23).Uses = 0 : PlayerShit.Achievements(3) = 1
-        Save.d()
+        Save.Write()
         Stars.LoadDefaults()
         Dim galaxy = Stars.Locations(500).Name
         PlayerShit.Reset() : PCInfo.Reset() : Stars.LoadDefaults()

@@ -83,7 +83,7 @@ Public Class HomeSystemTests
         Assert.Equal({"HyperDrive"}, Names())
         Assert.Equal(New Point(0, 1), HyperDrive.Route)
         ' Coming back from star 1, Enter on the Sun flies the whole way to SunSS.
-        PCInfo.StarNoNe = 1
+        PCInfo.CurrentStarNo = 1
         PCInfo.POS_GM = Point.Zero
         Start(New Galaxy_Map)
         Frame()
@@ -93,7 +93,7 @@ Public Class HomeSystemTests
             Frame()
         Next
         Assert.Equal({"SunSS"}, Names())
-        Assert.Equal(0, PCInfo.StarNoNe)
+        Assert.Equal(0, PCInfo.CurrentStarNo)
         Assert.True(SunSS.scene)
     End Sub
 
