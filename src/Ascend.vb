@@ -7,8 +7,8 @@ Public Class Ascend
 
     Dim AniTime As Double
 
-    Dim probepos As Point
-    Dim probeposs As Point
+    Dim probeStep As Point
+    Dim probePosition As Point
     Dim pos As Point
     Dim degrees As Double
     Dim rota As Single
@@ -34,8 +34,8 @@ Public Class Ascend
         sters = NewSters(300)
         pos = New Point(540, 260)
         playerpos = New Point(900, 200)
-        probeposs = New Point(pos.X + 100, pos.Y + 100)
-        probepos = New Point(400, 400)
+        probePosition = New Point(pos.X + 100, pos.Y + 100)
+        probeStep = New Point(400, 400)
         degrees = 0
         defaultsize = 200
         expo = 1
@@ -49,9 +49,9 @@ Public Class Ascend
         If AniTime > 2 Then
             AniTime = 0
             degrees += 1
-            probepos = New Point(probepos.X - 1, probepos.Y - 1)
-            probeposs = New Point(playerpos.X + (pos.X + 100 - playerpos.X) * probepos.X / 400, playerpos.Y + (pos.Y + 100 - playerpos.Y) * probepos.X / 400)
-            If probepos.X <= 0 Then
+            probeStep = New Point(probeStep.X - 1, probeStep.Y - 1)
+            probePosition = New Point(playerpos.X + (pos.X + 100 - playerpos.X) * probeStep.X / 400, playerpos.Y + (pos.Y + 100 - playerpos.Y) * probeStep.X / 400)
+            If probeStep.X <= 0 Then
                 ScreenManager.AddScreen(New Orbit())
                 ScreenManager.UnloadScreen("Ascend")
             End If
@@ -191,10 +191,10 @@ Public Class Ascend
                 End If
         End Select
 
-        ' Probe size shrinks as probepos grows. With probepos (100, 200) it is 15 by 22, and the
+        ' Probe size shrinks as probeStep grows. With probeStep (100, 200) it is 15 by 22, and the
         ' width reaches 0 at X = 400. Origin (5, 8) is the middle of the 10x16 source, so
-        ' probeposs is the probe's centre and the 5.7 radian tilt turns it about that centre.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(probeposs.X, probeposs.Y, CInt(20 - probepos.X / 20), CInt(32 - probepos.Y / 20)), New Rectangle(269, 1, 10, 16), Color.White, 5.7, New Vector2(5, 8), SpriteEffects.None, 0)
+        ' probePosition is the probe's centre and the 5.7 radian tilt turns it about that centre.
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(probePosition.X, probePosition.Y, CInt(20 - probeStep.X / 20), CInt(32 - probeStep.Y / 20)), New Rectangle(269, 1, 10, 16), Color.White, 5.7, New Vector2(5, 8), SpriteEffects.None, 0)
         ' Origin (9, 10) is the middle of the 18x20 source, so playerpos is the ship's centre. The
         ' destination is three times the source. The angle is degrees / 150 in radians, so 300
         ' degrees gives 2 radians.

@@ -5,8 +5,8 @@ Imports Microsoft.Xna.Framework.Input
 Public Class Descend
     Inherits BaseScreen
     Dim AniTime As Double
-    Dim probepos As Point
-    Dim probeposs As Point
+    Dim probeStep As Point
+    Dim probePosition As Point
     Dim pos As Point
     Dim degrees As Double
     Dim rota As Single
@@ -18,7 +18,7 @@ Public Class Descend
 
     ''' <summary>
     ''' The body sits where Orbit drew it; the probe leaves the craft above it and heads for the
-    ''' body's centre, shrinking as probepos grows.
+    ''' body's centre, shrinking as probeStep grows.
     ''' </summary>
     Public Sub New()
         Name = "Descend"
@@ -26,8 +26,8 @@ Public Class Descend
         sters = NewSters(300)
         pos = New Point(540, 260)
         playerpos = New Point(900, 200)
-        probeposs = playerpos
-        probepos = Point.Zero
+        probePosition = playerpos
+        probeStep = Point.Zero
         degrees = 0
         defaultsize = 200
         expo = 1
@@ -42,9 +42,9 @@ Public Class Descend
         If AniTime > 2 Then
             AniTime = 0
             degrees += 1
-            probepos = New Point(probepos.X + 1, probepos.Y + 1)
-            probeposs = New Point(playerpos.X + (pos.X + 100 - playerpos.X) * probepos.X / 400, playerpos.Y + (pos.Y + 100 - playerpos.Y) * probepos.X / 400)
-            If probepos.X >= 400 Then
+            probeStep = New Point(probeStep.X + 1, probeStep.Y + 1)
+            probePosition = New Point(playerpos.X + (pos.X + 100 - playerpos.X) * probeStep.X / 400, playerpos.Y + (pos.Y + 100 - playerpos.Y) * probeStep.X / 400)
+            If probeStep.X >= 400 Then
                 ScreenManager.AddScreen(New Landing)
                 ScreenManager.AddScreen(New GenerateTerrain)
                 ScreenManager.UnloadScreen("Descend")
@@ -237,11 +237,11 @@ Public Class Descend
 
         End Select
 
-        ' The probe is drawn at probeposs but sized from probepos, so it shrinks as probepos
-        ' grows. For example, probepos (100, 200) gives 15 x 22, and the width reaches 0 at
-        ' probepos.X = 400. The origin (5, 8) is the centre of the 10 x 16 source, so the fixed
+        ' The probe is drawn at probePosition but sized from probeStep, so it shrinks as probeStep
+        ' grows. For example, probeStep (100, 200) gives 15 x 22, and the width reaches 0 at
+        ' probeStep.X = 400. The origin (5, 8) is the centre of the 10 x 16 source, so the fixed
         ' 2.7 radian tilt turns it about its middle.
-        SpriteBatch.Draw(Textures.SS, New Rectangle(probeposs.X, probeposs.Y, (20 - CInt((probepos.X / 20))), (32 - CInt((probepos.Y / 20)))), New Rectangle(269, 1, 10, 16), Color.White, 2.7F, New Vector2(5, 8), SpriteEffects.None, 0)
+        SpriteBatch.Draw(Textures.SS, New Rectangle(probePosition.X, probePosition.Y, (20 - CInt((probeStep.X / 20))), (32 - CInt((probeStep.Y / 20)))), New Rectangle(269, 1, 10, 16), Color.White, 2.7F, New Vector2(5, 8), SpriteEffects.None, 0)
 
 
         ' The 18 x 20 source is drawn at 3x as 54 x 60. The origin (9, 10) is its centre in source

@@ -85,7 +85,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
                 End Select
                 Landing.landed = False
                 Landing.Height = 450
-                dc = 50
+                crashCountdown = 50
             End If
 
             ' KeyDown repeats every frame the key is held, so sea level moves continuously.
@@ -104,7 +104,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
         ' is discarded, not carried into the next frame.
         If AniTime > 2 Then
             AniTime = 0
-            pass += 0.1
+            wavePhase += 0.1
             roveranim += 1
             ' roveranim cycles through 0 to 100 (101 values). The frame ranges in Draw cover
             ' exactly that span.
@@ -130,39 +130,38 @@ Public Class GenerateTerrain : Inherits BaseScreen
                 x = Landing.Height + Terrain(Landing.exx + h.Y).Y
                 Dim vecter As New Vector2(11, y - x)
                 ' A drop under 3 pixels across 11 columns counts as level enough.
-                If Math.Abs(vecter.Y) < 3 Then Rover.cans = True Else Rover.cans = False
-                Dim j As Double = Math.Atan2(vecter.Y, vecter.X)
+                If Math.Abs(vecter.Y) < 3 Then Rover.OnLevelGround = True Else Rover.OnLevelGround = False
 
                 ' Negated because Atan2 works with Y pointing up while SpriteBatch rotation works
                 ' in screen space.
-                great = j * -1
+                roverTilt = Math.Atan2(vecter.Y, vecter.X) * -1
 
 
-                Dim hedumbbbbb As Integer = 420
+                Dim groundY As Integer = 420
                 ' While floating, the view is not re-anchored to the ground. The only change is
                 ' the possible return to state 1.
                 If Rover.stait = 7 Then
-                    If Landing.Height + Terrain(Landing.exx + h.X + 5).Y < hedumbbbbb Then
-                        Dim bloobie As Integer = Landing.Height + Terrain(Landing.exx + h.X + 5).Y - hedumbbbbb
-                        If Rover.stait = 7 And bloobie < sl Then Rover.stait = 1
+                    If Landing.Height + Terrain(Landing.exx + h.X + 5).Y < groundY Then
+                        Dim groundOffset As Integer = Landing.Height + Terrain(Landing.exx + h.X + 5).Y - groundY
+                        If Rover.stait = 7 And groundOffset < sl Then Rover.stait = 1
                     End If
                 Else
 
 
                     ' Scrolls the world so the ground under the rover (h.X + 5 = column 320) sits
-                    ' at screen y 420. wyy moves the other way so the lander sprite keeps its
-                    ' place on the ground. For example, Height 100 and Y 330 give 430, so bloobie
-                    ' = 10, Height becomes 90 and wyy grows by 10.
-                    If Landing.Height + Terrain(Landing.exx + h.X + 5).Y < hedumbbbbb Then
-                        Dim bloobie As Integer = Landing.Height + Terrain(Landing.exx + h.X + 5).Y - hedumbbbbb
-                        If Rover.stait = 7 And bloobie < sl Then Rover.stait = 1
-                        Landing.Height = Landing.Height - bloobie
-                        Landing.wyy = Landing.wyy + bloobie
-                    ElseIf Landing.Height + Terrain(Landing.exx + h.X + 5).Y > hedumbbbbb Then
-                        Dim bloobie As Integer = Landing.Height + Terrain(Landing.exx + h.X + 5).Y - hedumbbbbb
-                        If Rover.stait = 7 And bloobie < sl Then Rover.stait = 1
-                        Landing.Height = Landing.Height - bloobie
-                        Landing.wyy = Landing.wyy + bloobie
+                    ' at screen y 420. LanderOffsetY moves the other way so the lander sprite keeps its
+                    ' place on the ground. For example, Height 100 and Y 330 give 430, so groundOffset
+                    ' = 10, Height becomes 90 and LanderOffsetY grows by 10.
+                    If Landing.Height + Terrain(Landing.exx + h.X + 5).Y < groundY Then
+                        Dim groundOffset As Integer = Landing.Height + Terrain(Landing.exx + h.X + 5).Y - groundY
+                        If Rover.stait = 7 And groundOffset < sl Then Rover.stait = 1
+                        Landing.Height = Landing.Height - groundOffset
+                        Landing.LanderOffsetY = Landing.LanderOffsetY + groundOffset
+                    ElseIf Landing.Height + Terrain(Landing.exx + h.X + 5).Y > groundY Then
+                        Dim groundOffset As Integer = Landing.Height + Terrain(Landing.exx + h.X + 5).Y - groundY
+                        If Rover.stait = 7 And groundOffset < sl Then Rover.stait = 1
+                        Landing.Height = Landing.Height - groundOffset
+                        Landing.LanderOffsetY = Landing.LanderOffsetY + groundOffset
                     End If
                 End If
 
@@ -244,12 +243,12 @@ Public Class GenerateTerrain : Inherits BaseScreen
                 ' low speed.
                 If lowheight - highheight > 9 And Landing.landed = True Then deathtype = 1
 
-                ' dc counts ticks so the crash or splash sprite shows for a while before leaving
+                ' crashCountdown counts ticks so the crash or splash sprite shows for a while before leaving
                 ' for orbit.
                 If deathtype > 0 Then
-                    dc -= 1
-                    If dc <= 0 Then
-                        dc = 500
+                    crashCountdown -= 1
+                    If crashCountdown <= 0 Then
+                        crashCountdown = 500
                         ' These fields are Shared, so they outlive this screen. They are reset
                         ' here so the next landing starts from the same generator settings and
                         ' altitude.
@@ -287,7 +286,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
     End Sub
 
     Dim ophset As Integer = 0
-    Private pass As Double = 0.0001
+    Private wavePhase As Double = 0.0001
     Public Overrides Sub Draw()
         ' PointClamp keeps the sprite-sheet pixels sharp when source rectangles are scaled, mostly
         ' to twice their size.
@@ -353,7 +352,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
                     Else
                         If hasocean Then
                             For I = 0 To 256
-                                SpriteBatch.Draw(Textures.Null, New Rectangle(I * 5, Landing.Height + sl - Math.Sin(I + pass), 5, 720 - sl + Math.Abs(Landing.Height)), DataBase.CB_StarModule(PCInfo.Body).Colous(1))
+                                SpriteBatch.Draw(Textures.Null, New Rectangle(I * 5, Landing.Height + sl - Math.Sin(I + wavePhase), 5, 720 - sl + Math.Abs(Landing.Height)), DataBase.CB_StarModule(PCInfo.Body).Colous(1))
                             Next
                         End If
                     End If
@@ -469,7 +468,7 @@ Public Class GenerateTerrain : Inherits BaseScreen
             ' Only states 0 to 2 show a parachute. Above height 1300 it is drawn as a narrow
             ' streamer, below as a full canopy.
             If Landing.staye = 0 Or Landing.staye = 1 Or Landing.staye = 2 Then
-                If Landing.Poof = True And Landing.Parachutu > 0 Then
+                If Landing.ChuteOpen = True And Landing.Parachutu > 0 Then
                     If Landing.Height > 1300 Then
                         SpriteBatch.Draw(Textures.SS, New Rectangle(646, 346, 16, 54), New Rectangle(241, 21, 8, 27), Color.White)
                     Else
@@ -521,42 +520,42 @@ Public Class GenerateTerrain : Inherits BaseScreen
             End Select
 
         ElseIf Landing.released = True Then
-            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + Rover.xhi, 420 - Landing.wyy, 28, 26), New Rectangle(228, 1, 14, 13), Color.White)
+            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + Rover.LanderOffsetX, 420 - Landing.LanderOffsetY, 28, 26), New Rectangle(228, 1, 14, 13), Color.White)
 
 
             Select Case Rover.stait
                 Case 0
                     ophset = 0
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 22, 12), New Rectangle(182, 35, 11, 6), Color.White, great, New Vector2(5.5, 3), facedir, 0)
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 22, 12), New Rectangle(182, 35, 11, 6), Color.White, roverTilt, New Vector2(5.5, 3), facedir, 0)
                 Case 1
                     ophset = 0
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(182, 24, 14, 8), Color.White, great, New Vector2(7, 4), facedir, 0)
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(182, 24, 14, 8), Color.White, roverTilt, New Vector2(7, 4), facedir, 0)
                 Case 2
                     Select Case roveranim
                         Case 0 To 33
                             ophset = 1
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 30, 16), New Rectangle(197, 15, 15, 8), Color.White, great, New Vector2(7.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 30, 16), New Rectangle(197, 15, 15, 8), Color.White, roverTilt, New Vector2(7.5, 4), facedir, 0)
                         Case 34 To 66
                             ophset = 2
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 32, 16), New Rectangle(197, 24, 16, 8), Color.White, great, New Vector2(8, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 32, 16), New Rectangle(197, 24, 16, 8), Color.White, roverTilt, New Vector2(8, 4), facedir, 0)
                         Case 67 To 100
                             ophset = 3
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(197, 33, 17, 8), Color.White, great, New Vector2(8.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(197, 33, 17, 8), Color.White, roverTilt, New Vector2(8.5, 4), facedir, 0)
                     End Select
                 Case 3
                     ophset = 3
                     Select Case roveranim
                         Case 0 To 20
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 24, 17, 8), Color.White, great, New Vector2(8.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 24, 17, 8), Color.White, roverTilt, New Vector2(8.5, 4), facedir, 0)
                         Case 21 To 40
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 33, 17, 8), Color.White, great, New Vector2(8.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 33, 17, 8), Color.White, roverTilt, New Vector2(8.5, 4), facedir, 0)
                         Case 41 To 60
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 24, 17, 8), Color.White, great, New Vector2(8.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 24, 17, 8), Color.White, roverTilt, New Vector2(8.5, 4), facedir, 0)
                         Case 61 To 80
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 33, 17, 8), Color.White, great, New Vector2(8.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(215, 33, 17, 8), Color.White, roverTilt, New Vector2(8.5, 4), facedir, 0)
                         Case 81 To 100
                             ophset = 1
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 30, 16), New Rectangle(197, 15, 15, 8), Color.White, great, New Vector2(7.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 30, 16), New Rectangle(197, 15, 15, 8), Color.White, roverTilt, New Vector2(7.5, 4), facedir, 0)
 
 
                     End Select
@@ -564,24 +563,24 @@ Public Class GenerateTerrain : Inherits BaseScreen
                     ophset = 0
                     Select Case roveranim
                         Case 0 To 10
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(197, 58, 14, 8), Color.White, great, New Vector2(7, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(197, 58, 14, 8), Color.White, roverTilt, New Vector2(7, 4), facedir, 0)
                         Case 11 To 20
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(197, 45, 14, 8), Color.White, great, New Vector2(7, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(197, 45, 14, 8), Color.White, roverTilt, New Vector2(7, 4), facedir, 0)
                         Case 21 To 30
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(197, 71, 14, 8), Color.White, great, New Vector2(7, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 28, 16), New Rectangle(197, 71, 14, 8), Color.White, roverTilt, New Vector2(7, 4), facedir, 0)
                         Case 31 To 40
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 415, 28, 18), New Rectangle(182, 44, 14, 9), Color.White, great, New Vector2(7.0, 4.5), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 415, 28, 18), New Rectangle(182, 44, 14, 9), Color.White, roverTilt, New Vector2(7.0, 4.5), facedir, 0)
                         Case 41 To 50
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 414, 28, 20), New Rectangle(182, 56, 14, 10), Color.White, great, New Vector2(7.0, 5), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 414, 28, 20), New Rectangle(182, 56, 14, 10), Color.White, roverTilt, New Vector2(7.0, 5), facedir, 0)
                         Case 51 To 60
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 413, 28, 22), New Rectangle(182, 68, 14, 11), Color.White, great, New Vector2(7.0, 5.5), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 413, 28, 22), New Rectangle(182, 68, 14, 11), Color.White, roverTilt, New Vector2(7.0, 5.5), facedir, 0)
                         Case 61 To 70
 
                             ' The unfold animation itself switches the rover to state 6 (solar) at
                             ' frame 61. Charging in Update starts only after Draw reaches that
                             ' frame.
                             ophset = -1
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 412, 30, 24), New Rectangle(181, 80, 15, 12), Color.White, great, New Vector2(7.5, 6), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 412, 30, 24), New Rectangle(181, 80, 15, 12), Color.White, roverTilt, New Vector2(7.5, 6), facedir, 0)
                             Rover.stait = 6
                     End Select
                 Case 5
@@ -589,26 +588,26 @@ Public Class GenerateTerrain : Inherits BaseScreen
                     Select Case roveranim
                         Case 0 To 50
                             ophset = 1
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 30, 16), New Rectangle(213, 15, 15, 8), Color.White, great, New Vector2(7.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 30, 16), New Rectangle(213, 15, 15, 8), Color.White, roverTilt, New Vector2(7.5, 4), facedir, 0)
                         Case 51 To 60
                             ophset = 3
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(214, 58, 17, 8), Color.White, great, New Vector2(8.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 34, 16), New Rectangle(214, 58, 17, 8), Color.White, roverTilt, New Vector2(8.5, 4), facedir, 0)
                         Case 61 To 70
                             ophset = 4
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 36, 16), New Rectangle(213, 71, 18, 8), Color.White, great, New Vector2(9, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 36, 16), New Rectangle(213, 71, 18, 8), Color.White, roverTilt, New Vector2(9, 4), facedir, 0)
                         Case 71 To 80
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 38, 16), New Rectangle(197, 84, 19, 8), Color.White, great, New Vector2(9.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 38, 16), New Rectangle(197, 84, 19, 8), Color.White, roverTilt, New Vector2(9.5, 4), facedir, 0)
                         Case 81 To 90
                             ophset = 6
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 40, 16), New Rectangle(217, 84, 20, 8), Color.White, great, New Vector2(10, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 40, 16), New Rectangle(217, 84, 20, 8), Color.White, roverTilt, New Vector2(10, 4), facedir, 0)
                         Case 91 To 100
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 38, 16), New Rectangle(232, 50, 19, 8), Color.White, great, New Vector2(9.5, 4), facedir, 0)
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 416, 38, 16), New Rectangle(232, 50, 19, 8), Color.White, roverTilt, New Vector2(9.5, 4), facedir, 0)
                     End Select
                 Case 6
                     ophset = -1
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 412, 30, 24), New Rectangle(181, 80, 15, 12), Color.White, great, New Vector2(7.5, 6), facedir, 0)
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(640 + ophset * flep, 412, 30, 24), New Rectangle(181, 80, 15, 12), Color.White, roverTilt, New Vector2(7.5, 6), facedir, 0)
                 Case 7
-                    SpriteBatch.Draw(Textures.SS, New Rectangle(639, 412 + Math.Sin(pass), 32, 20), New Rectangle(214, 43, 16, 10), Color.White, 0, New Vector2(8, 5), facedir, 0)
+                    SpriteBatch.Draw(Textures.SS, New Rectangle(639, 412 + Math.Sin(wavePhase), 32, 20), New Rectangle(214, 43, 16, 10), Color.White, 0, New Vector2(8, 5), facedir, 0)
             End Select
 
         End If
@@ -617,12 +616,12 @@ Public Class GenerateTerrain : Inherits BaseScreen
         SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 1280, 720), Landing.colous)
 
         If Landing.released = True Then
-            If Rover.xhi < -600 Then
+            If Rover.LanderOffsetX < -600 Then
                 SpriteBatch.Draw(Textures.SS, New Rectangle(0, 412, 54, 14), New Rectangle(130, 35, 27, 7), Color.White, 0, New Vector2(0, 0), SpriteEffects.None, 0)
-                SpriteBatch.DrawString(Fonts.Arial_8, Math.Abs(Rover.xhi), New Vector2(6, 412), Color.Red)
-            ElseIf Rover.xhi > 600 Then
+                SpriteBatch.DrawString(Fonts.Arial_8, Math.Abs(Rover.LanderOffsetX), New Vector2(6, 412), Color.Red)
+            ElseIf Rover.LanderOffsetX > 600 Then
                 SpriteBatch.Draw(Textures.SS, New Rectangle(1226, 412, 54, 14), New Rectangle(130, 35, 27, 7), Color.White, 0, New Vector2(0, 0), SpriteEffects.FlipHorizontally, 0)
-                SpriteBatch.DrawString(Fonts.Arial_8, Rover.xhi, New Vector2(1228, 412), Color.Red)
+                SpriteBatch.DrawString(Fonts.Arial_8, Rover.LanderOffsetX, New Vector2(1228, 412), Color.Red)
             End If
             SpriteBatch.Draw(Textures.SS, New Rectangle(607, 592, 64, 128), New Rectangle(163, 29, 8, 16), Color.White)
             ' Bars light from the bottom up at thresholds emax, 5/6, 2/3, 1/2, 1/3 and 1/6 of
@@ -753,77 +752,77 @@ Public Class GenerateTerrain : Inherits BaseScreen
                         ' Draw call for this save. Next(-10000, 10000) excludes the upper bound,
                         ' which puts the column between 40000 and 59999.
                         Dim ran As New System.Random(PCInfo.Seed)
-                        Dim help As Integer = ran.Next(-10000, 10000)
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
                         ' Columns after the monolith copy its height so the sprite stands on flat
-                        ' ground. For example, with help = 1234, columns 51235 to 51262 take the Y
+                        ' ground. For example, with monolithOffset = 1234, columns 51235 to 51262 take the Y
                         ' of column 51234.
-                        If i > 50000 + help And i < 50000 + help + 29 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 29 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Pandora" And PCInfo.StarName = "Alpha Centauri A" Then
                         Dim ran As New System.Random(PCInfo.Seed + 1)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i > 50000 + help And i < 50000 + help + 60 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 60 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Bop" And PCInfo.StarName = "Kerbol" Then
                         Dim ran As New System.Random(PCInfo.Seed + 2)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i = help Then Console.WriteLine(50000 + help)
-                        If i > 50000 + help And i < 50000 + help + 19 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i = monolithOffset Then Console.WriteLine(50000 + monolithOffset)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 19 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Hel" And PCInfo.StarName = "Thanatos" Then
                         Dim ran As New System.Random(PCInfo.Seed + 3)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i = help Then Console.WriteLine(50000 + help)
-                        If i > 50000 + help And i < 50000 + help + 18 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i = monolithOffset Then Console.WriteLine(50000 + monolithOffset)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 18 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Octopopoulos" And PCInfo.StarName = "Kalamari" Then
                         Dim ran As New System.Random(PCInfo.Seed + 4)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i = help Then Console.WriteLine(50000 + help)
-                        If i > 50000 + help And i < 50000 + help + 18 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i = monolithOffset Then Console.WriteLine(50000 + monolithOffset)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 18 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Sovyett" And PCInfo.StarName = "Proletaria" Then
                         Dim ran As New System.Random(PCInfo.Seed + 5)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i = help Then Console.WriteLine(50000 + help)
-                        If i > 50000 + help And i < 50000 + help + 18 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i = monolithOffset Then Console.WriteLine(50000 + monolithOffset)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 18 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Blob" And PCInfo.StarName = "Blob" Then
                         Dim ran As New System.Random(PCInfo.Seed + 6)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i = help Then Console.WriteLine(50000 + help)
-                        If i > 50000 + help And i < 50000 + help + 18 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i = monolithOffset Then Console.WriteLine(50000 + monolithOffset)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 18 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                     If DataBase.CB_StarModule(PCInfo.Body).Name = "Home" And PCInfo.StarName = "Bramenia" Then
                         Dim ran As New System.Random(PCInfo.Seed + 7)
-                        Dim help As Integer = ran.Next(-10000, 10000)
-                        If i = help Then Console.WriteLine(50000 + help)
-                        If i > 50000 + help And i < 50000 + help + 18 Then
-                            Terrain(i).Y = Terrain(help + 50000).Y
+                        Dim monolithOffset As Integer = ran.Next(-10000, 10000)
+                        If i = monolithOffset Then Console.WriteLine(50000 + monolithOffset)
+                        If i > 50000 + monolithOffset And i < 50000 + monolithOffset + 18 Then
+                            Terrain(i).Y = Terrain(monolithOffset + 50000).Y
                         End If
                     End If
                 End If
             End If
         Next
     End Sub
-    Dim great As Single = 0
+    Dim roverTilt As Single = 0
     Dim cooloff As Integer = 100
     Dim warning As Boolean = False
-    Dim dc As Integer = 50
+    Dim crashCountdown As Integer = 50
     Public Shared flep As Integer = 1
     Public Shared facedir As Integer = 0
 End Class

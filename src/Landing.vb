@@ -21,11 +21,11 @@ Public Class Landing
     Public Shared released As Boolean
 
     Public Shared exx As Integer
-    Public Shared wyy As Integer
+    Public Shared LanderOffsetY As Integer
 
     Public Shared atmosphere As Boolean
     Public Shared Parachutu As Double
-    Public Shared Poof As Boolean
+    Public Shared ChuteOpen As Boolean
 
     Public Shared weather As Integer
     Public Shared tyme As Single
@@ -52,7 +52,7 @@ Public Class Landing
         Vel = Vector2.Zero
         landed = False
         released = False
-        Poof = False
+        ChuteOpen = False
         Parachutu = 0
         exx = 50000
         colous = New Color(0, 0, 0, 0)
@@ -155,14 +155,14 @@ Public Class Landing
             released = True
             energy = emax
             ScreenManager.AddScreen(New Rover)
-            wyy += 18
+            LanderOffsetY += 18
             Console.WriteLine(exx)
         End If
 
 
-        ' The parachute opens only once per descent, because Poof is never cleared here.
-        If Input.KeyPressed(Keys.Enter) And Poof = False And released = False And landed = False Then
-            Poof = True
+        ' The parachute opens only once per descent, because ChuteOpen is never cleared here.
+        If Input.KeyPressed(Keys.Enter) And ChuteOpen = False And released = False And landed = False Then
+            ChuteOpen = True
             Parachutu = PlayerShit.Parachutu
         End If
 
@@ -231,16 +231,16 @@ Public Class Landing
             Next
         End If
 
-        Dim dick As Integer
+        Dim spinDivisor As Integer
 
-        dick = 1000
+        spinDivisor = 1000
         If dir = True Then
             ' The body rotates about an origin 400 pixels below the sprite. For example, tyme 0
             ' gives 0.2 radians, and dir selects the direction of rotation.
-            SpriteBatch.Draw(Textures.SS, New Rectangle(1280 / 2 - 50 / 2, 775, 50, 50), New Rectangle(161, 396, 31, 31), Stars.Locations(PCInfo.StarNo).colour, (tyme + 200) / dick, New Vector2(0, 400), SpriteEffects.None, 0.0F)
+            SpriteBatch.Draw(Textures.SS, New Rectangle(1280 / 2 - 50 / 2, 775, 50, 50), New Rectangle(161, 396, 31, 31), Stars.Locations(PCInfo.StarNo).colour, (tyme + 200) / spinDivisor, New Vector2(0, 400), SpriteEffects.None, 0.0F)
         Else
 
-            SpriteBatch.Draw(Textures.SS, New Rectangle(1280 / 2 - 50 / 2, 775, 50, 50), New Rectangle(161, 396, 31, 31), Stars.Locations(PCInfo.StarNo).colour, (-tyme - 205) / dick, New Vector2(0, 400), SpriteEffects.None, 0.0F)
+            SpriteBatch.Draw(Textures.SS, New Rectangle(1280 / 2 - 50 / 2, 775, 50, 50), New Rectangle(161, 396, 31, 31), Stars.Locations(PCInfo.StarNo).colour, (-tyme - 205) / spinDivisor, New Vector2(0, 400), SpriteEffects.None, 0.0F)
         End If
 
 

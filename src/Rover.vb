@@ -32,23 +32,23 @@ Public Class Rover
 
     End Sub
     Public Shared stait As Integer = 1
-    Public Shared opens As Boolean = False
-    Public Shared cans As Boolean = False
+    Public Shared MenuOpen As Boolean = False
+    Public Shared OnLevelGround As Boolean = False
     Public Shared Ores(24) As Integer
     Public Shared OresINT(24) As Integer
 
     Public Overrides Sub HandleInput()
 
-        If (Input.KeyDown(Keys.D) Or Input.KeyDown(Keys.Right)) And PlayerShit.energy > 0 And stait > 0 And opens = False Then
+        If (Input.KeyDown(Keys.D) Or Input.KeyDown(Keys.Right)) And PlayerShit.energy > 0 And stait > 0 And MenuOpen = False Then
             ' Only stait 1 or 7 moves. Any other positive stait switches to 1, and that frame
             ' still costs energy.
             If stait = 1 Or stait = 7 Then
 
                 Landing.exx += 1
-                ' xhi moves by 2 per step while exx moves by 1, so xhi stays even and xhi / 2 is
-                ' whole. The exit adds xhi / 2 to exx, which cancels these steps: 10 steps right
-                ' give exx +10 and xhi -20, then exx -10.
-                xhi -= 2
+                ' LanderOffsetX moves by 2 per step while exx moves by 1, so LanderOffsetX stays even and LanderOffsetX / 2 is
+                ' whole. The exit adds LanderOffsetX / 2 to exx, which cancels these steps: 10 steps right
+                ' give exx +10 and LanderOffsetX -20, then exx -10.
+                LanderOffsetX -= 2
             Else : stait = 1
             End If
             GenerateTerrain.facedir = 0
@@ -57,35 +57,35 @@ Public Class Rover
             ' second. Holding both directions costs 0.14 a frame.
             PlayerShit.energy -= 0.07
         End If
-        If (Input.KeyDown(Keys.A) Or Input.KeyDown(Keys.Left)) And PlayerShit.energy > 0 And stait > 0 And opens = False Then
+        If (Input.KeyDown(Keys.A) Or Input.KeyDown(Keys.Left)) And PlayerShit.energy > 0 And stait > 0 And MenuOpen = False Then
             If stait = 1 Or stait = 7 Then
                 Landing.exx -= 1
-                xhi += 2
+                LanderOffsetX += 2
             Else : stait = 1
             End If
             GenerateTerrain.facedir = 1
             GenerateTerrain.flep = -1
             PlayerShit.energy -= 0.07
         End If
-        ' opens also blocks driving, so the rover stays still while the menu is up.
-        If Input.KeyPressed(Keys.Enter) And opens = False And cans Then
+        ' MenuOpen also blocks driving, so the rover stays still while the menu is up.
+        If Input.KeyPressed(Keys.Enter) And MenuOpen = False And OnLevelGround Then
             ScreenManager.AddScreen(New Rover_Menu)
-            opens = True
+            MenuOpen = True
         End If
     End Sub
     Public Shared offset As Single
-    Public Shared xhi As Integer
+    Public Shared LanderOffsetX As Integer
 
     Dim AniTime As Double = 0
     Public Overrides Sub Update()
 
         If stait = 0 Then
             Landing.released = False
-            Landing.exx += xhi / 2
-            ' wyy is read here before being cleared on the next line.
-            Landing.Height += (Landing.wyy - 18)
-            Landing.wyy = 0
-            xhi = 0
+            Landing.exx += LanderOffsetX / 2
+            ' LanderOffsetY is read here before being cleared on the next line.
+            Landing.Height += (Landing.LanderOffsetY - 18)
+            Landing.LanderOffsetY = 0
+            LanderOffsetX = 0
             ScreenManager.UnloadScreen("Rover")
         End If
         ' Running out of energy ends the mode on the next Update, through stait = 0.

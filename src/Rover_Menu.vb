@@ -77,19 +77,19 @@ Public Class Rover_Menu
                 Case 2
                     If GenerateTerrain.deathtype = 0 Then
 
-                        ' Docking needs the lander released and Rover.xhi within 12 of -14, so
-                        ' strictly between -26 and -2. For example, xhi = -20 gives |-6| = 6 and
+                        ' Docking needs the lander released and Rover.LanderOffsetX within 12 of -14, so
+                        ' strictly between -26 and -2. For example, LanderOffsetX = -20 gives |-6| = 6 and
                         ' is accepted.
-                        If Landing.released And Math.Abs(Rover.xhi + 14) < 12 Then
+                        If Landing.released And Math.Abs(Rover.LanderOffsetX + 14) < 12 Then
 
                             Landing.released = False
-                            ' This reads xhi before it is reset to 0 below. Swapping the order
+                            ' This reads LanderOffsetX before it is reset to 0 below. Swapping the order
                             ' would move the lander by zero.
-                            Landing.exx = Landing.exx + (Rover.xhi / 2)
+                            Landing.exx = Landing.exx + (Rover.LanderOffsetX / 2)
                             Landing.Height = Landing.Height + 6
-                            Landing.wyy = 0
+                            Landing.LanderOffsetY = 0
 
-                            Rover.xhi = 0
+                            Rover.LanderOffsetX = 0
 
                             ' Rover ore slot j is added to player slot j + 100. The last rover
                             ' slot is not transferred.
@@ -103,13 +103,13 @@ Public Class Rover_Menu
             End Select
             ' This runs after every Enter, so the menu closes even when the chosen action was
             ' refused.
-            Rover.opens = False
+            Rover.MenuOpen = False
             ScreenManager.UnloadScreen("RoverMenu")
             GenerateTerrain.roveranim = 0
         End If
 
         If Input.KeyPressed(Keys.Escape) Then
-            Rover.opens = False
+            Rover.MenuOpen = False
             ScreenManager.UnloadScreen("RoverMenu")
             GenerateTerrain.roveranim = 0
         End If
