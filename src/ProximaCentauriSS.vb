@@ -235,7 +235,6 @@ Public Class ProximaCentauriSS
 
                     If x0 < Globals.GameSize.X / 2 And x1 > Globals.GameSize.X / 2 And y0 < Globals.GameSize.Y / 2 And y1 > Globals.GameSize.Y / 2 Then
 
-                        'temp Pointer
                         PCInfo.BodyName = DataBase.CB_ProximaCentauriSS(n).Name
 
                         Prompt = 2

@@ -76,7 +76,7 @@ Public Class RC_Main
             End If
         End If
 
-        If (Input.KeyPressed(Keys.S) Or Input.KeyPressed(Keys.Down)) And player.Y < 437 Then 'new (Written when attempting to leave a room instead of trying enter yet)
+        If (Input.KeyPressed(Keys.S) Or Input.KeyPressed(Keys.Down)) And player.Y < 437 Then
             ' Flipping the sign keeps the door number, so Math.Abs in Draw still opens that door.
             entering *= -1
         End If

@@ -157,7 +157,6 @@ Public Class αCentauriASS
         ' The star is centred on (640 + offset.X, 360 + offset.Y) and is 50 times scale pixels
         ' wide. At scale 2 with no pan it covers 100 by 100 pixels from (590, 310).
         Dim glowAlpha As Integer
-        'inital draw call
         'Draw starS
         SpriteBatch.Draw(
                 Textures.SS,

@@ -38,11 +38,10 @@ Public Class αCentauriBSS : Inherits BaseScreen
         ' The glow uses the same square as the sun and is drawn after it, so it sits on top,
         ' tinted grey by brightness.X and faded by glowAlpha.
         Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset.X + 640 - 25 * scale, offset.Y + 360 - 25 * scale, 50 * scale, 50 * scale), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, glowAlpha))
-        'SSFG
         For i = 1 To DataBase.CB_SunSS.Length - 1 - limiter
             If DataBase.CB_SunSS(i).Drawable Then
                 ' Because of the shift by one, Case 0 is CB_SunSS(1).
-                Select Case i - 1 'How to search
+                Select Case i - 1
                     Case 0 'Mercury/lv1
                         ' Named bodies move their source rectangle right by slide. Entries under
                         ' Case Else do not.
