@@ -14,7 +14,7 @@ Public Class Credits
     Dim MenuPos As Vector2
     Dim scroll As Integer
     Dim AniTime As Double
-    Dim sters(49) As Rectangle
+    Dim sters() As Rectangle
     Public Sub New()
         Name = "Credits"
         sters = NewSters(50)

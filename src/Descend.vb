@@ -246,7 +246,7 @@ Public Class Descend
 
         ' The 18 x 20 source is drawn at 3x as 54 x 60. The origin (9, 10) is its centre in source
         ' pixels, so the craft spins in place at degrees / 150 radians.
-        SpriteBatch.Draw(Textures.SS, New Rectangle(playerpos.X, playerpos.Y, 54, 60), New Rectangle(129, 108, 18, 20), Color.White, CSng((degrees / 150)), New Vector2(9, 10), SpriteEffects.None, 0)
+        SpriteBatch.Draw(Textures.SS, New Rectangle(playerpos.X, playerpos.Y, 54, 60), New Rectangle(129, 108, 18, 20), Color.White, degrees / 150, New Vector2(9, 10), SpriteEffects.None, 0)
 
         SpriteBatch.End()
     End Sub

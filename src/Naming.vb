@@ -204,11 +204,11 @@ Public Class Naming
             PCInfo.Reset()
             ' This runs after PCInfo.Reset(), so whatever Reset leaves in Seed is the starting
             ' value.
-            For b As Integer = 0 To nayme.ToCharArray.Length - 1
+            For b As Integer = 0 To nayme.Length - 1
                 ' Each character adds the cube of its UTF-16 code, so "AB" gives 65^3 + 66^3 =
                 ' 274625 + 287496 = 562121. The sum ignores order, so "AB" and "BA" give the same
                 ' seed. An empty seed adds nothing.
-                PCInfo.Seed = CInt(PCInfo.Seed + (AscW(nayme.ToCharArray(b, 1)) ^ 3))
+                PCInfo.Seed = CInt(PCInfo.Seed + (AscW(nayme(b)) ^ 3))
             Next
             Stars.LoadDefaults()
             ScreenManager.UnloadScreen("Naming")

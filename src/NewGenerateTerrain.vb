@@ -81,8 +81,7 @@ Public Class NewGenerateTerrain
             End If
         End If
 
-        Dim widthinchunks As Integer = gen1
-        For i = gen0 To widthinchunks
+        For i = gen0 To gen1
             world(i) = New Chunk
             Dim rand As New Random(seed + i + SeedOffset)
             ' Counts down once per value. At zero a new run of 2 to 29 values starts with a new
@@ -176,7 +175,6 @@ Public Class NewGenerateTerrain
         SpriteBatch.Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, SamplerState.PointClamp, DepthStencilState.Default, RasterizerState.CullNone)
 
         SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 1280, 720), Color.CornflowerBlue)
-        Dim rnd As New Random(seed)
         For i = 0 To 2
             For y = 0 To world(i).Values.Length - 1
                 SpriteBatch.Draw(Textures.Null, New Rectangle(((i - 1) * 640 + y) * 2 + camera.X, world(i).Values(y) + world(i).offset + camera.Y, 2, 20), Color.LawnGreen)

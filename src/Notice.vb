@@ -21,10 +21,8 @@ Public Class Notice
     End Sub
     Public Overrides Sub Update()
 
-        Dim gametime = Globals.GameTime
-
         ' Counts milliseconds, so 5000 means five seconds after the first Update.
-        AniTime += gametime.ElapsedGameTime.TotalMilliseconds
+        AniTime += Globals.GameTime.ElapsedGameTime.TotalMilliseconds
         If AniTime > 5000 Then
             AniTime = 0
             ScreenManager.AddScreen(New TitleScreen)

@@ -83,9 +83,8 @@ Public Class Options
     Public Overrides Sub Draw()
         SpriteBatch.Begin(SpriteSortMode.BackToFront, BlendState.AlphaBlend, SamplerState.PointClamp, DepthStencilState.Default, RasterizerState.CullNone)
 
-        Dim X = 0
         Dim Y As Integer
-        For i = X To sters.Length - 1
+        For i = 0 To sters.Length - 1
             ' Only a zero result draws a star silver, so each star is white on most frames and
             ' twinkles on the rare silver one.
             If GetRandom(0, 1000) > 0 Then

@@ -24,8 +24,6 @@ Public Class Rover
         ' Ores and OresINT are shared, so every new Rover zeroes the counts left by the last one.
         ' Both hold 25 entries, 0 to 24.
         For I = 0 To Ores.Length - 1
-            Ores(I) = New Single
-            OresINT(I) = New Integer
             Ores(I) = 0
             OresINT(I) = Ores(I)
         Next

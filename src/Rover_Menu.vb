@@ -40,9 +40,6 @@ Public Class Rover_Menu
 
 
     Public Overrides Sub HandleInput()
-        Dim d As Integer
-        Dim H As Integer
-
         Dim j As Integer
 
         If Input.KeyPressed(Keys.Up) Or Input.KeyPressed(Keys.W) Then
@@ -120,8 +117,6 @@ Public Class Rover_Menu
 
         Dim entryY As Integer
         Dim z As Integer
-
-        Dim p As String
 
         With Globals.SpriteBatch
             .Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, SamplerState.PointClamp, DepthStencilState.Default, RasterizerState.CullNone)

@@ -413,8 +413,8 @@ Public Class SunSS
             ' Drawing "WARNING" twice, half a pixel apart, thickens the text.
             Globals.SpriteBatch.DrawString(Fonts.Arial_16, "WARNING", New Vector2(CSng(639.5 - (Fonts.Arial_16.MeasureString("WARNING").X / 2)), 201), Color.Black * fade)
 
-            Globals.SpriteBatch.DrawString(Fonts.Arial_16, "WARNING", New Vector2(CSng(640 - (Fonts.Arial_16.MeasureString("WARNING").X / 2)), 201), Color.Black * fade)
-            Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Going Out Of Range", New Vector2(CSng(640 - (Fonts.Arial_16.MeasureString("Going Out Of Range").X / 2)), 221), Color.White * fade)
+            Globals.SpriteBatch.DrawString(Fonts.Arial_16, "WARNING", New Vector2(640 - (Fonts.Arial_16.MeasureString("WARNING").X / 2), 201), Color.Black * fade)
+            Globals.SpriteBatch.DrawString(Fonts.Arial_16, "Going Out Of Range", New Vector2(640 - (Fonts.Arial_16.MeasureString("Going Out Of Range").X / 2), 221), Color.White * fade)
         End If
 
         ' The black panel inset in the white one leaves a border and a top strip for the body

@@ -120,7 +120,7 @@ Public Class TC_Repair
 
         ' The origin is the centre of the 21x18 source rectangle, so the ship spins about its
         ' middle at that point.
-        SpriteBatch.Draw(Textures.SS, New Rectangle(CInt(960), GameSize.Y / 2, 210, 180), New Rectangle(198, 275, 21, 18), Color.White, rotation, New Vector2(10.5F, 9), SpriteEffects.None, 0)
+        SpriteBatch.Draw(Textures.SS, New Rectangle(960, GameSize.Y / 2, 210, 180), New Rectangle(198, 275, 21, 18), Color.White, rotation, New Vector2(10.5F, 9), SpriteEffects.None, 0)
 
         Dim yy As Integer = 300
 

@@ -42,26 +42,26 @@ Public Class TC_Upgrade
     End Sub
 
     Public Overrides Sub HandleInput()
-        If [Input].KeyPressed(Keys.I) = True And PlayerShit.InvOpen = False Then
+        If Input.KeyPressed(Keys.I) = True And PlayerShit.InvOpen = False Then
             ScreenManager.AddScreen(New Inventory)
             PlayerShit.InvOpen = True
         End If
 
         ' Move to the previous menu entry?
-        If [Input].KeyPressed(Keys.W) = True Or [Input].KeyPressed(Keys.Up) = True Then
+        If Input.KeyPressed(Keys.W) = True Or Input.KeyPressed(Keys.Up) = True Then
             MenuSelect -= 1
 
             If MenuSelect < 0 Then MenuSelect = Entries.Count - 1
         End If
 
         ' Move to the next menu entry?
-        If [Input].KeyPressed(Keys.S) = True Or [Input].KeyPressed(Keys.Down) = True Then
+        If Input.KeyPressed(Keys.S) = True Or Input.KeyPressed(Keys.Down) = True Then
             MenuSelect += 1
 
             If MenuSelect > Entries.Count - 1 Then MenuSelect = 0
         End If
 
-        If [Input].KeyPressed(Keys.Enter) = True Then
+        If Input.KeyPressed(Keys.Enter) = True Then
             'buy that bullshit
             If Entries(MenuSelect).Enabled Then
                 Select Case menu
