@@ -193,7 +193,7 @@ Partial Public Class Atoms
                                                                Color.White)
                         ' Always drawn as a dark 50x50 square, whatever the body's Size.
                         Case 195 To 209
-                            SpriteBatch.Draw(Textures.SS, New Rectangle(Bodies(i).Location.X - (25), Bodies(i).Location.Y - (25), _
+                            SpriteBatch.Draw(Textures.SS, New Rectangle(Bodies(i).Location.X - 25, Bodies(i).Location.Y - 25, _
                                                                50, 50), New Rectangle(32, 30, 31, 31), _
                                                                New Color(20, 20, 20))
                         ' A new random tint every frame, so these bodies flicker.

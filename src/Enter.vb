@@ -69,16 +69,16 @@ Public Class Enter
         Next
 
         If amination > 5 Then
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, (275), 21, 18), Color.White, 0.0F, New Vector2(0, 0), SpriteEffects.FlipHorizontally, 0.0F)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, 275, 21, 18), Color.White, 0.0F, New Vector2(0, 0), SpriteEffects.FlipHorizontally, 0.0F)
         Else
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, (294), 21, 18), Color.White, 0.0F, New Vector2(0, 0), SpriteEffects.FlipHorizontally, 0.0F)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, 294, 21, 18), Color.White, 0.0F, New Vector2(0, 0), SpriteEffects.FlipHorizontally, 0.0F)
         End If
 
         ' Seven layers, each centred on 440,350 via the 28.5 origin (half the 57 px source). Layer
         ' c is 260+(c-1)*10 px, grey (c-1)*40 and turns at rot/c. For example c=7 is 320 px, grey
         ' 240, rot/7.
         For c = 1 To 7
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((320 + (120)), (350), (260 + ((c - 1) * 10)), (260 + ((c - 1) * 10))), New Rectangle(129, (482 - 54), (57), (119 - 62)), New Color(((c - 1) * 40), ((c - 1) * 40), ((c - 1) * 40)), rot / c, New Vector2(28.5, 28.5), SpriteEffects.None, 0.0F)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(440, 350, 260 + (c - 1) * 10, 260 + (c - 1) * 10), New Rectangle(129, 428, 57, 57), New Color((c - 1) * 40, (c - 1) * 40, (c - 1) * 40), rot / c, New Vector2(28.5, 28.5), SpriteEffects.None, 0.0F)
         Next
 
         Globals.SpriteBatch.End()

@@ -69,16 +69,16 @@ Public Class Exitin
         Next
 
         If amination > 5 Then
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, (275), 21, 18), Color.White)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, 275, 21, 18), Color.White)
         Else
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, (294), 21, 18), Color.White)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(pos, 350, 21, 18), New Rectangle(198, 294, 21, 18), Color.White)
         End If
 
 
         ' Seven layers centred at 440,350, sizes 260 to 320, grey 0 to 240. Outer layers turn
         ' slower (rot/c).
         For c = 1 To 7
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((320 + (120)), (350), (260 + ((c - 1) * 10)), (260 + ((c - 1) * 10))), New Rectangle(129, (482 - 54), (57), (119 - 62)), New Color(((c - 1) * 40), ((c - 1) * 40), ((c - 1) * 40)), rot / c, New Vector2(28.5, 28.5), SpriteEffects.None, 0.0F)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(440, 350, 260 + (c - 1) * 10, 260 + (c - 1) * 10), New Rectangle(129, 428, 57, 57), New Color((c - 1) * 40, (c - 1) * 40, (c - 1) * 40), rot / c, New Vector2(28.5, 28.5), SpriteEffects.None, 0.0F)
         Next
 
         Globals.SpriteBatch.End()

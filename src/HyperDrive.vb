@@ -115,10 +115,10 @@ Public Class HyperDrive
         Next
         ' GameSize.Y/2 - 155 centres the 310 px star vertically. The ship below is a 2x-scaled
         ' 22x18 frame centred on screen.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + (500), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(129, (333), (62), (62)), Stars.Locations(Route.X).colour)
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + (8200), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(129, (333), (62), (62)), Stars.Locations(Route.Y).colour)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + 500, ((Globals.GameSize.Y / 2) - 155), 310, 310), New Rectangle(129, 333, 62, 62), Stars.Locations(Route.X).colour)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(offset + 8200, ((Globals.GameSize.Y / 2) - 155), 310, 310), New Rectangle(129, 333, 62, 62), Stars.Locations(Route.Y).colour)
         ' Alpha 0 under XNA's premultiplied AlphaBlend adds the glow instead of covering the star.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((offset + (8200)), ((Globals.GameSize.Y / 2) - 155), (310), (310)), New Rectangle(192, (333), (62), (62)), New Color(brightness.X, brightness.X, brightness.X, 0))
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((offset + 8200), ((Globals.GameSize.Y / 2) - 155), 310, 310), New Rectangle(192, 333, 62, 62), New Color(brightness.X, brightness.X, brightness.X, 0))
         Globals.SpriteBatch.Draw(Textures.SS, New Rectangle((Globals.GameSize.X / 2) - 22, ((Globals.GameSize.Y / 2) - 18), 44, 36), New Rectangle(197, 313, 22, 18), Color.White)
 
 

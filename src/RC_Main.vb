@@ -61,7 +61,7 @@ Public Class RC_Main
         End If
 
         'entering door checks--------------------------------------------------------------
-        If (Input.KeyPressed(Keys.W) Or Input.KeyPressed(Keys.Up)) And player.Y > 440 And entering = 0 Then ' See if we should start moving the player
+        If (Input.KeyPressed(Keys.W) Or Input.KeyPressed(Keys.Up)) And player.Y > TC_Main.Standing.Y And entering = 0 Then ' See if we should start moving the player
             ' Zones are 150 wide every 200 pixels from 140, matching the doors drawn at 50 + doorShift.
             If player.X > 140 And (player.X + player.Width) < 290 Then
                 entering = 1

@@ -49,7 +49,7 @@ Public Class Rover
                 LanderOffsetX -= 2
             Else : stait = 1
             End If
-            GenerateTerrain.facedir = 0
+            GenerateTerrain.facedir = SpriteEffects.None
             GenerateTerrain.flep = 1
             ' KeyDown fires on every held frame, about 4.2 energy a second at 60 frames per
             ' second. Holding both directions costs 0.14 a frame.
@@ -61,7 +61,7 @@ Public Class Rover
                 LanderOffsetX += 2
             Else : stait = 1
             End If
-            GenerateTerrain.facedir = 1
+            GenerateTerrain.facedir = SpriteEffects.FlipHorizontally
             GenerateTerrain.flep = -1
             PlayerShit.energy -= 0.07
         End If

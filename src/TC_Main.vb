@@ -53,7 +53,7 @@ Public Class TC_Main : Inherits BaseScreen
             walking = -1
         End If
 
-        If (Input.KeyDown(Keys.W) Or Input.KeyDown(Keys.Up)) And player.Y > 440 And entering = 0 Then
+        If (Input.KeyDown(Keys.W) Or Input.KeyDown(Keys.Up)) And player.Y > Standing.Y And entering = 0 Then
             ' Each zone is 150 wide and sits 200 apart from the next, and the player must fit
             ' wholly inside one. The middle zone leaves entering at 0, so only four doors can
             ' be entered. The entering = 0 guard stops a second door from starting while one

@@ -51,13 +51,13 @@ Public Class Taking_Off
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(0, 0, 1280, 720), New Color(0, (400 - height), (700 - height), (650 - height)))
 
         If takenoff Then
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(627, 620, 26, 78), New Rectangle(207, (96), 13, 39), Color.White)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(627, 620, 26, 78), New Rectangle(207, 96, 13, 39), Color.White)
             ' Flame overlay shows on steps 5 to 7 of each 8-step cycle.
             If aminate > 4 Then
-                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(627, 620, 26, 78), New Rectangle(207, (135), 13, 39), Color.White)
+                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(627, 620, 26, 78), New Rectangle(207, 135, 13, 39), Color.White)
             End If
         Else
-            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(629, 620, (11 * 2), 60), New Rectangle(208, (96), 11, 30), Color.White)
+            Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(629, 620, (11 * 2), 60), New Rectangle(208, 96, 11, 30), Color.White)
         End If
 
         For c = 0 To ground.Length - 1
@@ -67,10 +67,10 @@ Public Class Taking_Off
         Next
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(620, 680 + height, 66, 10), Color.Gray)
 
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(651, 620 + height, 26, 60), New Rectangle(189, (96), 13, 29), Color.White)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(651, 620 + height, 26, 60), New Rectangle(189, 96, 13, 29), Color.White)
 
         ' The sun sinks only 1 px per 100 of height.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(100, 20 + (height / 100), 60, 60), New Rectangle(32, (30), 31, 31), Color.Yellow)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(100, 20 + (height / 100), 60, 60), New Rectangle(32, 30, 31, 31), Color.Yellow)
 
         Globals.SpriteBatch.End()
     End Sub
