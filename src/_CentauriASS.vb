@@ -161,7 +161,7 @@ Public Class αCentauriASS
         SpriteBatch.Draw(
                 Textures.SS,
                 New Rectangle(offset.X + (640 - (25 * scale)), offset.Y + (360 - (25 * scale)), 50 * scale, 50 * scale),
-                New Rectangle(1 + (128 * 1), (1 * 331) + 1 + (2 * 1), (0 * 62) + (0 * 1) + 61, 61),
+                New Rectangle(129, 334, 61, 61),
                 DataBase.CB_αCentauriASS(0).Colour)
 
         'point lighting to planets
@@ -170,7 +170,7 @@ Public Class αCentauriASS
         SpriteBatch.Draw(
                 Textures.SS,
                 New Rectangle(offset.X + (640 - (25 * scale)), offset.Y + (360 - (25 * scale)), 50 * scale, 50 * scale),
-                New Rectangle(1 + (128 * 2), (1 * 331) + 1 + (2 * 1), (0 * 62) + (0 * 1) + 61, 61),
+                New Rectangle(257, 334, 61, 61),
                 New Color(brightness.X, brightness.X, brightness.X, glowAlpha)
                 )
 
@@ -183,7 +183,7 @@ Public Class αCentauriASS
                         SpriteBatch.Draw(
                             Textures.SS,
                             New Rectangle(DataBase.CB_αCentauriASS(i).Drawpt.X, DataBase.CB_αCentauriASS(i).Drawpt.Y, DataBase.CB_αCentauriASS(i).DrawSz.X, DataBase.CB_αCentauriASS(i).DrawSz.Y),
-                            New Rectangle(0 + 32, (4 * 30) + 4 + 4, (1 * 31), (1 * 31)),
+                            New Rectangle(32, 128, 31, 31),
                             Color.White,
                             DataBase.CB_αCentauriASS(i).Rotation, DataBase.CB_αCentauriASS(i).RotDr,
                             SpriteEffects.None, 0.0!)
@@ -191,7 +191,7 @@ Public Class αCentauriASS
                         SpriteBatch.Draw(
                             Textures.SS,
                             New Rectangle(DataBase.CB_αCentauriASS(i).Drawpt.X, DataBase.CB_αCentauriASS(i).Drawpt.Y, DataBase.CB_αCentauriASS(i).DrawSz.X, DataBase.CB_αCentauriASS(i).DrawSz.Y),
-                            New Rectangle(0 + 1, (4 * 30) + 4 + 4, (1 * 31), (1 * 31)),
+                            New Rectangle(1, 128, 31, 31),
                             Color.White,
                             DataBase.CB_αCentauriASS(i).Rotation, DataBase.CB_αCentauriASS(i).RotDr,
                             SpriteEffects.None, 0.0!)
@@ -202,14 +202,14 @@ Public Class αCentauriASS
                         SpriteBatch.Draw(
                          Textures.SS,
                          New Rectangle(DataBase.CB_αCentauriASS(i).Drawpt.X, DataBase.CB_αCentauriASS(i).Drawpt.Y, DataBase.CB_αCentauriASS(i).DrawSz.X, DataBase.CB_αCentauriASS(i).DrawSz.Y),
-                         New Rectangle(2 + 1, 6 + 2, 1 * 19 + 1, 1 * 16 + 1),               'eye
+                         New Rectangle(3, 8, 20, 17),               'eye
                          DataBase.CB_αCentauriASS(i).Colour,
-                         DataBase.CB_αCentauriASS(i).Rotation, New Vector2(20 / 2 + 0.5, 17 / 2),
+                         DataBase.CB_αCentauriASS(i).Rotation, New Vector2(10.5, 8.5),
                          SpriteEffects.None, 0.0!)
                         SpriteBatch.Draw(
                          Textures.SS,
                          New Rectangle(DataBase.CB_αCentauriASS(i).Drawpt.X, DataBase.CB_αCentauriASS(i).Drawpt.Y, DataBase.CB_αCentauriASS(i).DrawSz.X, DataBase.CB_αCentauriASS(i).DrawSz.Y),
-                         New Rectangle(1 + 55, 4 + 0, 7, 6),               'iris
+                         New Rectangle(56, 4, 7, 6),               'iris
                          Color.Black,
                          DataBase.CB_αCentauriASS(i).Rotation, New Vector2(7 / 2, 7 / 2),
                          SpriteEffects.None, 0.0!)
@@ -222,8 +222,8 @@ Public Class αCentauriASS
         'draw player
         SpriteBatch.Draw(
                 Textures.SS,
-                New Rectangle((GameSize.X / 2) - ((1 * 14) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 14) / 2) + (1 - (1 * 1)), 1 * 14 - (1 * 1), 1 * 14 - (1 * 1)),
-                New Rectangle(1 + ((1 * 14) + 1 * 42), 0 + 1, 1 * 14 - (1 - 1 * 1), 1 * 14 - (1 - 1 * 1)),
+                New Rectangle(GameSize.X / 2 - 7, GameSize.Y / 2 - 7, 13, 13),
+                New Rectangle(57, 1, 14, 14),
                 Color.Red)
         ' blazin is true while an arrow is held and shows a flame frame. aminate above 10 picks
         ' one of the two frames.
@@ -233,14 +233,14 @@ Public Class αCentauriASS
                     If aminate > 10 Then
                         SpriteBatch.Draw(
                               Textures.SS,
-                              New Rectangle((GameSize.X / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 21) / 2) + (1 - (1 * 1)), 1 * 18 - (1 * 1), 1 * 21 - (1 * 1)),
-                              New Rectangle(1 + ((1 * 18) + 1 * 129), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 21 - (1 - 1 * 1)),
+                              New Rectangle(GameSize.X / 2 - 9, GameSize.Y / 2 - 10.5, 17, 20),
+                              New Rectangle(148, 75, 18, 21),
                               Color.White)
                     Else
                         SpriteBatch.Draw(
                           Textures.SS,
-                          New Rectangle((GameSize.X / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 22) / 2) + (1 - (1 * 1)), 1 * 18 - (1 * 1), 1 * 22 - (1 * 1)),
-                          New Rectangle(1 + ((1 * 18) + 1 * 148), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 22 - (1 - 1 * 1)),
+                          New Rectangle(GameSize.X / 2 - 9, GameSize.Y / 2 - 11, 17, 21),
+                          New Rectangle(167, 75, 18, 22),
                           Color.White)
                     End If
 
@@ -251,16 +251,16 @@ Public Class αCentauriASS
                     If aminate > 10 Then
                         SpriteBatch.Draw(
                              Textures.SS,
-                             New Rectangle((GameSize.X / 2) - ((1 * 21) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), 1 * 21 - (1 * 1), 1 * 18 - (1 * 1)),
-                             New Rectangle(1 + ((1 * 21) + 1 * 171), 0 + 1, 1 * 21 - (1 - 1 * 1), 1 * 18 - (1 - 1 * 1)),
+                             New Rectangle(GameSize.X / 2 - 10.5, GameSize.Y / 2 - 9, 20, 17),
+                             New Rectangle(193, 1, 21, 18),
                              Color.White,
                              0.0!, New Vector2(0, 0),
                              SpriteEffects.FlipHorizontally, 0.0!)
                     Else
                         SpriteBatch.Draw(
                               Textures.SS,
-                              New Rectangle((GameSize.X / 2) - ((1 * 22) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), 1 * 22 - (1 * 1), 1 * 18 - (1 * 1)),
-                              New Rectangle(1 + ((1 * 22) + 1 * 149), 0 + 1, 1 * 22 - (1 - 1 * 1), 1 * 18 - (1 - 1 * 1)),
+                              New Rectangle(GameSize.X / 2 - 11, GameSize.Y / 2 - 9, 21, 17),
+                              New Rectangle(172, 1, 22, 18),
                               Color.White,
                               0.0!, New Vector2(0, 0),
                               SpriteEffects.FlipHorizontally, 0.0!)
@@ -270,16 +270,16 @@ Public Class αCentauriASS
                     If aminate > 10 Then
                         SpriteBatch.Draw(
                           Textures.SS,
-                          New Rectangle((GameSize.X / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 21) / 2) + (1 - (1 * 1)), 1 * 18 - (1 * 1), 1 * 21 - (1 * 1)),
-                          New Rectangle(1 + ((1 * 18) + 1 * 129), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 21 - (1 - 1 * 1)),
+                          New Rectangle(GameSize.X / 2 - 9, GameSize.Y / 2 - 10.5, 17, 20),
+                          New Rectangle(148, 75, 18, 21),
                           Color.White,
                           0.0!, New Vector2(0, 0),
                           SpriteEffects.FlipVertically, 0.0!)
                     Else
                         SpriteBatch.Draw(
                           Textures.SS,
-                          New Rectangle((GameSize.X / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 22) / 2) + (1 - (1 * 1)), 1 * 18 - (1 * 1), 1 * 22 - (1 * 1)),
-                          New Rectangle(1 + ((1 * 18) + 1 * 167), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 22 - (1 - 1 * 1)),
+                          New Rectangle(GameSize.X / 2 - 9, GameSize.Y / 2 - 11, 17, 21),
+                          New Rectangle(186, 75, 18, 22),
                           Color.White,
                           0.0!, New Vector2(0, 0),
                           SpriteEffects.FlipVertically, 0.0!)
@@ -288,14 +288,14 @@ Public Class αCentauriASS
                     If aminate > 10 Then
                         SpriteBatch.Draw(
                               Textures.SS,
-                              New Rectangle((GameSize.X / 2) - ((1 * 21) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), 1 * 21 - (1 * 1), 1 * 18 - (1 * 1)),
-                              New Rectangle(1 + ((1 * 21) + 1 * 171), 0 + 1, 1 * 21 - (1 - 1 * 1), 1 * 18 - (1 - 1 * 1)),
+                              New Rectangle(GameSize.X / 2 - 10.5, GameSize.Y / 2 - 9, 20, 17),
+                              New Rectangle(193, 1, 21, 18),
                               Color.White)
                     Else
                         SpriteBatch.Draw(
                              Textures.SS,
-                             New Rectangle((GameSize.X / 2) - ((1 * 22) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), 1 * 22 - (1 * 1), 1 * 18 - (1 * 1)),
-                             New Rectangle(1 + ((1 * 22) + 1 * 149), 0 + 1, 1 * 22 - (1 - 1 * 1), 1 * 18 - (1 - 1 * 1)),
+                             New Rectangle(GameSize.X / 2 - 11, GameSize.Y / 2 - 9, 21, 17),
+                             New Rectangle(172, 1, 22, 18),
                              Color.White)
                     End If
             End Select
@@ -305,14 +305,14 @@ Public Class αCentauriASS
                 Case 0
                     SpriteBatch.Draw(
                                 Textures.SS,
-                                New Rectangle((GameSize.X / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 20) / 2) + (1 - (1 * 1)), 1 * 18 - (1 * 1), 1 * 20 - (1 * 1)),
-                                New Rectangle(1 + ((1 * 18) + 1 * 110), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 20 - (1 - 1 * 1)),
+                                New Rectangle(GameSize.X / 2 - 9, GameSize.Y / 2 - 10, 17, 19),
+                                New Rectangle(129, 75, 18, 20),
                                 Color.White)
                 Case 1
                     SpriteBatch.Draw(
                                 Textures.SS,
-                                New Rectangle((GameSize.X / 2) - ((1 * 20) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), 1 * 20 - (1 * 1), 1 * 18 - (1 * 1)),
-                                New Rectangle(1 + ((1 * 20) + 1 * 179), 0 + 1, 1 * 20 - (1 - 1 * 1), 1 * 18 - (1 - 1 * 1)),
+                                New Rectangle(GameSize.X / 2 - 10, GameSize.Y / 2 - 9, 19, 17),
+                                New Rectangle(200, 1, 20, 18),
                                 Color.White,
                                 0.0!, New Vector2(0, 0),
                                 SpriteEffects.FlipHorizontally, 0.0!)
@@ -320,8 +320,8 @@ Public Class αCentauriASS
                 Case 2
                     SpriteBatch.Draw(
                                 Textures.SS,
-                                New Rectangle((GameSize.X / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 20) / 2) + (1 - (1 * 1)), 1 * 18 - (1 * 1), 1 * 20 - (1 * 1)),
-                                New Rectangle(1 + ((1 * 18) + 1 * 110), 74 + 1, 1 * 18 - (1 - 1 * 1), 1 * 20 - (1 - 1 * 1)),
+                                New Rectangle(GameSize.X / 2 - 9, GameSize.Y / 2 - 10, 17, 19),
+                                New Rectangle(129, 75, 18, 20),
                                 Color.White,
                                 0.0!, New Vector2(0, 0),
                                 SpriteEffects.FlipHorizontally, 0.0!)
@@ -329,8 +329,8 @@ Public Class αCentauriASS
                 Case 3
                     SpriteBatch.Draw(
                                 Textures.SS,
-                                New Rectangle((GameSize.X / 2) - ((1 * 20) / 2) + (1 - (1 * 1)), (GameSize.Y / 2) - ((1 * 18) / 2) + (1 - (1 * 1)), 1 * 20 - (1 * 1), 1 * 18 - (1 * 1)),
-                                New Rectangle(1 + ((1 * 20) + 1 * 179), 0 + 1, 1 * 20 - (1 - 1 * 1), 1 * 18 - (1 - 1 * 1)),
+                                New Rectangle(GameSize.X / 2 - 10, GameSize.Y / 2 - 9, 19, 17),
+                                New Rectangle(200, 1, 20, 18),
                                 Color.White)
             End Select
 
@@ -359,13 +359,13 @@ Public Class αCentauriASS
             If DataBase.CB_αCentauriASS(i).Showing Then
                 If i = 0 Then
                     SpriteBatch.Draw(
-                        Textures.SS, New Rectangle(1172 + DataBase.CB_αCentauriASS(i).MiniMap.X, 662 + DataBase.CB_αCentauriASS(i).MiniMap.Y, 1 * 5, 1 * 5),
-                            New Rectangle(1 + ((1 * 7) + 1 * 93), 0 + 1, 1 * 7 - (1 - 1 * 1), 1 * 7 - (1 - 1 * 1)),
+                        Textures.SS, New Rectangle(1172 + DataBase.CB_αCentauriASS(i).MiniMap.X, 662 + DataBase.CB_αCentauriASS(i).MiniMap.Y, 5, 5),
+                            New Rectangle(101, 1, 7, 7),
                             DataBase.CB_αCentauriASS(i).Colour)
                 Else
                     SpriteBatch.Draw(
-                        Textures.SS, New Rectangle(1172 + DataBase.CB_αCentauriASS(i).MiniMap.X, 662 + DataBase.CB_αCentauriASS(i).MiniMap.Y, 1 * 5, 1 * 5),
-                            New Rectangle(1 + ((1 * 5) + 1 * 83), 0 + 1, 1 * 5 - (1 - 1 * 1), 1 * 5 - (1 - 1 * 1)),
+                        Textures.SS, New Rectangle(1172 + DataBase.CB_αCentauriASS(i).MiniMap.X, 662 + DataBase.CB_αCentauriASS(i).MiniMap.Y, 5, 5),
+                            New Rectangle(89, 1, 5, 5),
                             DataBase.CB_αCentauriASS(i).Colour)
                 End If
             End If
@@ -373,24 +373,24 @@ Public Class αCentauriASS
 
         ' The player marker is drawn after the body markers so it stays on top.
         SpriteBatch.Draw(
-                        Textures.SS, New Rectangle(1171 + 0, 661 + 0, 1 * 10, 1 * 10),
-                            New Rectangle(1 + ((1 * 10) + 1 * 61), 0 + 1, 1 * 10 - (1 - 1 * 1), 1 * 10 - (1 - 1 * 1)),
+                        Textures.SS, New Rectangle(1171, 661, 10, 10),
+                            New Rectangle(72, 1, 10, 10),
                             Color.Red)
 
         ' 0 To HP draws HP + 1 segments, each 5 pixels wide from x 28. HP 4 gives 5 segments
         ' coloured (192, 8, 0). HP 0 still draws one segment, and a negative HP draws none.
         For i As Integer = 0 To HP
             SpriteBatch.Draw(
-                        Textures.SS, New Rectangle(28 + (i * 1 * 5), 24, 1 * 5, 1 * 20),
-                            New Rectangle(1 + ((1 * 1) + 1 * 182), 0 + 1, 1 * 1 - (1 - 1 * 1), 1 * 5 - (1 - 1 * 1)),
+                        Textures.SS, New Rectangle(28 + i * 5, 24, 5, 20),
+                            New Rectangle(184, 1, 1, 5),
                             New Color(200 - (HP * 2), (HP * 2), 0))
         Next
 
         ' Drawn after the segments so this 13 by 7 sprite, scaled 4 times to 52 by 28, overlaps
         ' them.
         SpriteBatch.Draw(
-                        Textures.SS, New Rectangle(0, 20, 1 * 13 * 4, 1 * 7 * 4),
-                            New Rectangle(1 + ((1 * 13) + 1 * 169), 0, 1 * 13 - (1 - 1 * 1), 1 * 7 - (1 - 1 * 1)),
+                        Textures.SS, New Rectangle(0, 20, 52, 28),
+                            New Rectangle(183, 0, 13, 7),
                             Color.White)
 
 
