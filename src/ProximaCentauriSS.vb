@@ -157,9 +157,6 @@ Public Class ProximaCentauriSS
         'perspective
         If AniTime > 50 And scene Then
             AniTime = 0
-            For n As Integer = 0 To DataBase.CB_ProximaCentauriSS.Length - 1
-              
-            Next
             If scale < 30 Then
                 scale += 1
                 offset.X = offsetRAW.X * scale
@@ -210,11 +207,6 @@ Public Class ProximaCentauriSS
             ElseIf hvel < 0 Then
                 hvel += 0.5
             End If
-
-
-            For i As Integer = 0 To DataBase.CB_ProximaCentauriSS.Length - 1
-           
-            Next
 
         End If
 

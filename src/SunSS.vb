@@ -361,7 +361,7 @@ Public Class SunSS
 
         For i As Integer = 0 To missilea.Length - 1
             If missilea(i).goin = True Then
-                If missilea(i).goin = True Then Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(missilea(i).loc.X, missilea(i).loc.Y, 6, 12), New Rectangle(133, 92, 6, 12), Color.White, missilea(i).rot, New Vector2(3, 6), SpriteEffects.None, 0)
+                Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(missilea(i).loc.X, missilea(i).loc.Y, 6, 12), New Rectangle(133, 92, 6, 12), Color.White, missilea(i).rot, New Vector2(3, 6), SpriteEffects.None, 0)
 
             End If
 
@@ -390,7 +390,7 @@ Public Class SunSS
         End If
         ' Atan2(offset.X, -offset.Y) turns the marker's up side toward the sun. The origin of 25
         ' source pixels, beyond the 9-pixel cell, makes the marker circle the ship at a distance.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(CInt(Globals.GameSize.X / 2), CInt(Globals.GameSize.Y / 2), 14, 18), New Rectangle(130, 53, 7, 9), Color.White, CSng(Math.Atan2(offset.X, -offset.Y)), New Vector2(7 / 2, 50 / 2), SpriteEffects.None, 0)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(CInt(Globals.GameSize.X / 2), CInt(Globals.GameSize.Y / 2), 14, 18), New Rectangle(130, 53, 7, 9), Color.White, CSng(Math.Atan2(offset.X, -offset.Y)), New Vector2(3.5, 25), SpriteEffects.None, 0)
 
         ' Dark bands mark the map edge at 50000 from the sun's position. They are drawn only once
         ' offset is within 2000 (horizontal) or 1000 (vertical) of it.
@@ -437,7 +437,7 @@ Public Class SunSS
 
         If DataBase.CB_SunSS(91).Showing = True Then Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(1172 + DataBase.CB_SunSS(91).MiniMap.X, 662 + DataBase.CB_SunSS(91).MiniMap.Y, 5, 5), New Rectangle(84, 2, 5, 5), DataBase.CB_SunSS(91).Colour)
         ' The player marker is drawn last so it sits above any dot at the centre.
-        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(1172 - 1, 662 - 1, 10, 10), New Rectangle(72, 2, 10, 10), Color.Red)
+        Globals.SpriteBatch.Draw(Textures.SS, New Rectangle(1171, 661, 10, 10), New Rectangle(72, 2, 10, 10), Color.Red)
 
         Globals.SpriteBatch.Draw(Textures.Null, New Rectangle(1155, 20, 125, 20), Color.Black * 0.87F)
         ' Concatenating the Boolean prints "True" or "False".
