@@ -1,30 +1,30 @@
 Public Class MusicKeeper
-    Public Shared mooseke As Microsoft.Xna.Framework.Audio.SoundEffectInstance
+    Public Shared Instance As Microsoft.Xna.Framework.Audio.SoundEffectInstance
     ''' <summary>
-    ''' Each call replaces the shared instance, so Edeet only affects the most recently started
+    ''' Each call replaces the shared instance, so Edit only affects the most recently started
     ''' music.
     ''' </summary>
-    Public Shared Sub Plai(ByVal musik As Microsoft.Xna.Framework.Audio.SoundEffect, Optional ByVal looped As Boolean = True, Optional ByVal pitch As Single = 0.0F, Optional ByVal vol As Single = 1.0F)
-        mooseke = musik.CreateInstance
-        mooseke.IsLooped = looped
-        mooseke.Pitch = pitch
-        mooseke.Volume = vol
-        mooseke.Play()
+    Public Shared Sub Play(ByVal music As Microsoft.Xna.Framework.Audio.SoundEffect, Optional ByVal looped As Boolean = True, Optional ByVal pitch As Single = 0.0F, Optional ByVal vol As Single = 1.0F)
+        Instance = music.CreateInstance
+        Instance.IsLooped = looped
+        Instance.Pitch = pitch
+        Instance.Volume = vol
+        Instance.Play()
     End Sub
     ''' <summary>
-    ''' State 0 resumes, 1 pauses, 2 stops; other values only set pitch and volume. Plai must run
+    ''' State 0 resumes, 1 pauses, 2 stops; other values only set pitch and volume. Play must run
     ''' first.
     ''' </summary>
-    Public Shared Sub Edeet(Optional ByVal state As Integer = 1, Optional ByVal vol As Single = 1.0F, Optional ByVal pitch As Single = 0.0F)
-        mooseke.Pitch = pitch
-        mooseke.Volume = vol
+    Public Shared Sub Edit(Optional ByVal state As Integer = 1, Optional ByVal vol As Single = 1.0F, Optional ByVal pitch As Single = 0.0F)
+        Instance.Pitch = pitch
+        Instance.Volume = vol
         Select Case state
             Case Is = 0
-                mooseke.Resume()
+                Instance.Resume()
             Case Is = 1
-                mooseke.Pause()
+                Instance.Pause()
             Case Is = 2
-                mooseke.Stop()
+                Instance.Stop()
         End Select
 
     End Sub

@@ -1,5 +1,5 @@
 Public Class Sund
-    Public Shared Sub re()
+    Public Shared Sub Play()
         ' Builds a song from a fixed local file path.
         Dim song As Microsoft.Xna.Framework.Media.Song = Microsoft.Xna.Framework.Media.Song.FromUri("inception", New Uri("C:\Windows\Temp\Music.mp3"))
 
